@@ -47,7 +47,7 @@ Public Class DocSearchResult
             ' Words are split on commas and spaces. Empty parts and the words "and"/"or" are
             ' ignored, and every remaining word must occur. "pump, valve or seal" gives three LIKE
             ' terms.
-            Dim parts As String() = Text.RegularExpressions.Regex.Split(_fulltext.Trim.ToLower, "[, ]+")
+            Dim parts As String() = System.Text.RegularExpressions.Regex.Split(_fulltext.Trim.ToLower, "[, ]+")
             Dim joined As Boolean = False
             For Each fulltextPart As String In parts
                 If Not (fulltextPart = "" Or fulltextPart = "and" Or fulltextPart = "or") Then

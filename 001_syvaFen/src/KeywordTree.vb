@@ -415,7 +415,7 @@ Public Class KeywordTree
         For n = 0 To sortedTree.Count - 1
             Dim dumpX As String = ""
             kw = CType(sortedTree.GetByIndex(n), Keyword)
-            Dim colonSeq As String = Text.RegularExpressions.Regex.Replace(CType(sortedTree.GetKey(n), String), "[^:]", "")
+            Dim colonSeq As String = System.Text.RegularExpressions.Regex.Replace(CType(sortedTree.GetKey(n), String), "[^:]", "")
             ' Indents two spaces for each colon in the path, which means each level of depth.
             dumpX &= New String(" "c, colonSeq.Length * 2) & kw.myID & "=" & kw.myText & ">" & kw.mySuperiorID
             dumpX = dumpX.PadRight(50)
@@ -427,7 +427,7 @@ Public Class KeywordTree
             info &= ControlChars.CrLf & dumpX
         Next
         ' Puts _indent after every line break so that each dumped line is indented.
-        info = Text.RegularExpressions.Regex.Replace(info, "(?m)\n", "$&" & _indent)
+        info = System.Text.RegularExpressions.Regex.Replace(info, "(?m)\n", "$&" & _indent)
         Return info
     End Function
 End Class

@@ -121,7 +121,7 @@ Public Module KnowEnv
                                     "Documents", "", myNumbers))
     ' checkConfig rejects any value outside 0 to 99 and sizes the category table from it.
     myList.Add(New calratorLib.ConfigKey("CategoryMaxInternal", False, False, calratorLib.Config.ConfigValueType.CvInteger,
-                                    calratorLib.Config.ConfigCheckType.CcNoCheck, calratorLib.Config.ConfigSource.csSqlTable, "",
+                                    calratorLib.Config.ConfigCheckType.CcNoCheck, calratorLib.Config.ConfigSource.csSqlTable, "9",
                                     "Maximum category number for internal texts (0-99)", "", "KnowDocs", "", ""))
 
     myList.Add(New calratorLib.ConfigKey("CopyAttachmentsTo", False, False, calratorLib.Config.ConfigValueType.CvString,
@@ -169,6 +169,9 @@ Public Module KnowEnv
     myList.Add(New calratorLib.ConfigKey("DeleteDocAllowed", False, False, calratorLib.Config.ConfigValueType.CvBoolean,
                                     calratorLib.Config.ConfigCheckType.CcNoCheck, calratorLib.Config.ConfigSource.csSqlTable, "false",
                                     "Allow deletion of documents", "", "Documents", "", ""))
+    myList.Add(New calratorLib.ConfigKey("DeleteDocAsk", False, False, calratorLib.Config.ConfigValueType.CvString,
+                                    calratorLib.Config.ConfigCheckType.CcNoCheck, calratorLib.Config.ConfigSource.csSqlTable, "",
+                                    "Question asked before a document is deleted (empty: no question)", "", "Documents", "", ""))
     myList.Add(New calratorLib.ConfigKey("TitleMainWindow", False, False, calratorLib.Config.ConfigValueType.CvString,
                                     calratorLib.Config.ConfigCheckType.CcNoCheck, calratorLib.Config.ConfigSource.csSqlTable,
                                     "structure, archive and find your knowledge",

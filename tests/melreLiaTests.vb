@@ -1,0 +1,170 @@
+Imports System.Globalization
+Imports System.Reflection
+Imports System.Threading
+Imports Xunit
+
+Namespace melreLiaTests
+
+    ' The RTF editor control (issue 3), driven through its own toolbar and rtbBox events under Xvfb.
+    Public Class melreLiaTests
+        Implements IDisposable
+
+        Private Const NP As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        Private ReadOnly frm As New Form
+        Private ctl As melreLia.melreLia
+
+        Private Sub Build()
+            ctl = New melreLia.melreLia
+            frm.Controls.Add(ctl)
+            frm.Show() ' raises Load
+        End Sub
+
+        Public Sub New()
+            Build()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            frm.Dispose()
+        End Sub
+
+        Private Function Member(name As String) As Object
+            Return GetType(melreLia.melreLia).GetProperty(name, NP).GetValue(ctl)
+        End Function
+
+        Private Function Box() As RichTextBox
+            Return Member("rtbBox")
+        End Function
+
+        Private Function Bar() As ToolBar
+            Return Member("ctlToolBar")
+        End Function
+
+        ' Raises ctlToolBar.ButtonClick for the button with this tag.
+        Private Sub Click(tag As String)
+            Dim btn = Bar().Buttons.Cast(Of ToolBarButton).First(Function(b) CStr(b.Tag) = tag)
+            GetType(ToolBar).GetMethod("OnButtonClick", NP).Invoke(Bar(), {New ToolBarButtonClickEventArgs(btn)})
+        End Sub
+
+        ' Raises rtbBox.KeyPress with a Ctrl character (Ctrl+B arrives as ChrW(2)); True if handled.
+        Private Function Press(code As Integer) As Boolean
+            Dim e As New KeyPressEventArgs(ChrW(code))
+            GetType(Control).GetMethod("OnKeyPress", NP).Invoke(Box(), {e})
+            Return e.Handled
+        End Function
+
+        Private Sub SelectAll(text As String, style As FontStyle)
+            ctl.Text = text
+            Box().SelectAll()
+            Box().SelectionFont = New Font("Arial", 10, style)
+        End Sub
+
+        <Theory>
+        <InlineData("btnBold", 2, FontStyle.Bold)>
+        <InlineData("btnItalic", 20, FontStyle.Italic)>
+        <InlineData("btnUnderline", 31, FontStyle.Underline)>
+        Public Sub StyleTogglesOnlyItsOwnBit(tag As String, key As Integer, bit As FontStyle)
+            SelectAll("hello", FontStyle.Strikeout)
+            Click(tag)
+            Assert.Equal(FontStyle.Strikeout Or bit, Box().SelectionFont.Style)
+            Assert.True(Press(key))
+            Assert.Equal(FontStyle.Strikeout, Box().SelectionFont.Style)
+        End Sub
+
+        ' Mono 6.8's RichTextBox keeps no bullet or indent (SelectionBullet/SelectionIndent are
+        ' stubs); there only the wiring is seen, elsewhere the values are checked too.
+        <Fact>
+        Public Sub BulletTogglesIndentAddsTenUndentStopsAtZero()
+            SelectAll("hello", FontStyle.Regular)
+            Box().SelectionIndent = 5
+            Dim keeps As Boolean = Box().SelectionIndent = 5
+            Box().SelectionIndent = 0
+            Dim seen As New List(Of String)
+            Click("btnBullet") : seen.Add(Box().SelectionBullet)
+            Assert.True(Press(12)) : seen.Add(Box().SelectionBullet)
+            Click("btnIndent") : seen.Add(Box().SelectionIndent)
+            Assert.True(Press(29)) : seen.Add(Box().SelectionIndent)
+            Click("btnUndent") : seen.Add(Box().SelectionIndent)
+            Box().SelectionIndent = 5
+            Click("btnUndent") : seen.Add(Box().SelectionIndent)
+            Assert.Equal("hello", ctl.Text)
+            If keeps Then Assert.Equal("True,False,10,20,10,0", String.Join(",", seen))
+        End Sub
+
+        <Fact>
+        Public Sub MixedSelectionChangesNothing()
+            ctl.Rtf = "{\rtf1{\fonttbl{\f0 Arial;}{\f1 Courier New;}}\f0\fs20 ab\f1\fs28\i cd}"
+            Box().Select(1, 2) ' "bc": Arial and Courier
+            Assert.Null(Box().SelectionFont)
+            Dim before As String = ctl.Rtf
+            For Each tag In {"btnBold", "btnItalic", "btnUnderline"}
+                Click(tag)
+            Next
+            For Each key In {2, 20, 31}
+                Press(key)
+            Next
+            Assert.Equal(before, ctl.Rtf)
+        End Sub
+
+        <Theory>
+        <InlineData("{\rtf1\ansi hello \b world\b0}", "hello world")>
+        <InlineData("plain {not rtf}", "plain {not rtf}")>
+        Public Sub RtfLoadsRtfOnlyWhenItStartsWithBrace(value As String, text As String)
+            ctl.Rtf = value
+            Assert.Equal(text, ctl.Text)
+            Assert.Equal(text, Box().Text)
+        End Sub
+
+        <Fact>
+        Public Sub TextWritesPlainText()
+            ctl.Text = "some {\b text}"
+            Assert.Equal("some {\b text}", Box().Text)
+        End Sub
+
+        <Theory>
+        <InlineData(True)>
+        <InlineData(False)>
+        Public Sub ReadOnlyySetsBoxAndToolbar(value As Boolean)
+            ctl.ReadOnlyy = Not value
+            ctl.ReadOnlyy = value
+            Assert.Equal(value, Box().ReadOnly)
+            Assert.Equal(Not value, Bar().Enabled)
+        End Sub
+
+        <Theory>
+        <InlineData("http://example.org/a", "http://example.org/a")>
+        <InlineData("https://example.org/", "https://example.org/")>
+        <InlineData("ftp://example.org/f.txt", "ftp://example.org/f.txt")>
+        <InlineData("mailto:someone@example.org", "mailto:someone@example.org")>
+        <InlineData("news:comp.lang.basic", "news:comp.lang.basic")>
+        <InlineData("nntp://news.example.org/comp.lang", "nntp://news.example.org/comp.lang")>
+        <InlineData(" www.example.org ", "http://www.example.org/")>
+        <InlineData("file:///etc/passwd", Nothing)>
+        <InlineData("javascript:alert(1)", Nothing)>
+        <InlineData("telnet://example.org", Nothing)>
+        <InlineData("not a link", Nothing)>
+        <InlineData("", Nothing)>
+        <InlineData(Nothing, Nothing)>
+        Public Sub LinksOnlyForKnownSchemes(link As String, expected As String)
+            Dim uri = CType(GetType(melreLia.melreLia).GetMethod("getLinkUri", NP).Invoke(ctl, {link}), Uri)
+            Assert.Equal(expected, If(uri Is Nothing, Nothing, uri.AbsoluteUri))
+        End Sub
+
+        <Theory>
+        <InlineData("de-DE", "2,7,8,6,1,3,5")>
+        <InlineData("en-US", "2,0,4,6,1,3,5")>
+        Public Sub LoadPicksIconsByUiCulture(culture As String, indexes As String)
+            Dim saved = Thread.CurrentThread.CurrentUICulture
+            Try
+                Thread.CurrentThread.CurrentUICulture = New CultureInfo(culture)
+                ctl.Dispose()
+                Build()
+            Finally
+                Thread.CurrentThread.CurrentUICulture = saved
+            End Try
+            Assert.Equal(9, Bar().ImageList.Images.Count)
+            Assert.Equal(indexes, String.Join(",", Bar().Buttons.Cast(Of ToolBarButton).Select(Function(b) b.ImageIndex)))
+        End Sub
+
+    End Class
+
+End Namespace
