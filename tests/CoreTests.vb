@@ -84,3 +84,48 @@ Public Class LoginTests
         Assert.Null(KnowEnv.actUser)
     End Sub
 End Class
+
+Public Class KeywordTreeTests
+    <Fact>
+    Public Sub TreeChangesFromTheGuiReachTheDatabase()
+        TestEnv.start()
+        Dim myTree As KeywordTree = KnowEnv.actKeywordTree
+        Dim myRoots() As TreeNode = myTree.getTreeWinGUI()
+        Assert.Equal("Clients,Competencies,Processes,Products,Projects", String.Join(",", myRoots.Select(Function(n) n.Text).OrderBy(Function(t) t)))
+        Dim node = Function(_text As String) myRoots.First(Function(n) n.Text = _text)
+        Assert.Equal(4, node("Processes").Nodes.Count)
+        Assert.Equal("Phase 1,Phase 2,Phase 3", String.Join(",", node("Processes").Nodes(3).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text)))
+
+        node("Clients").Nodes.Add(New TreeNode("Client 5"))
+        node("Clients").Nodes(0).Text = "Client One"
+        Dim myMoved As TreeNode = node("Projects").Nodes(0)
+        myMoved.Remove()
+        node("Clients").Nodes.Add(myMoved)
+        node("Products").Nodes(3).Remove()
+        myTree.updateFromTreeWinGUI(myRoots)
+        myTree.storeChanges()
+        KnowEnv.reloadKeywordTree()
+
+        Assert.Equal(37L, TestEnv.count("Keyword"))
+        Assert.Equal(1L, TestEnv.count("Keyword WHERE kwdKeywordSer=2 AND kwdKeywordMixedcase='Client One' AND kwdKeywordLowercase='client one' AND kwdRev=2"))
+        Assert.Equal(1L, TestEnv.count("Keyword WHERE kwdKeywordMixedcase='Client 5' AND kwdKeywordSerSuperior=1 AND kwdKeywordSer>37"))
+        Assert.Equal(1L, TestEnv.count("Keyword WHERE kwdKeywordMixedcase='Project 1' AND kwdKeywordSerSuperior=1"))
+        Assert.Equal(0L, TestEnv.count("Keyword WHERE kwdKeywordMixedcase='Product 4'"))
+        Assert.Equal(6, KnowEnv.actKeywordTree.getTreeWinGUI().First(Function(n) n.Text = "Clients").Nodes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub UsedKeywordsAndLoopsAreRefused()
+        TestEnv.start()
+        Dim myDoc As New Doc("Uses Client 2")
+        myDoc.addKeyword(3)
+        myDoc.store()
+        Dim myTree As KeywordTree = KnowEnv.actKeywordTree
+        Assert.Throws(Of KnowExceptionKwInUse)(Sub() myTree.removeKeywordSubtree(1))
+        Assert.Equal("3/Client 2", myTree.checkKeywordInUse(1))
+        TestEnv.throwsCode("#know#kwErrKwLoopRejected", Sub() myTree.changeKeywordSuperiorID(21, 23))
+        myTree.removeKeywordSubtree(6)
+        myTree.storeChanges()
+        Assert.Equal(32L, TestEnv.count("Keyword"))
+    End Sub
+End Class
