@@ -1,4 +1,4 @@
-Imports klvLib
+Imports calratorLib
 
 Public Enum itemDropped
     idpAttachment = 1
@@ -13,9 +13,9 @@ Partial Public Class frmAbout
         FormInit(Me, Helpprovider1, False)
 
         PictureBox1.Image = __klvLibEnv.appIcon.ToBitmap
-        lblVersion.Text = __kEnv.appVersion(False)
+        lblVersion.Text = syvaFen.KnowEnv.appVersion(False)
         ' lblBuild is hidden in the designer, so this text is set but not shown.
-        lblBuild.Text = __kEnv.appVersion(True)
+        lblBuild.Text = syvaFen.KnowEnv.appVersion(True)
 
         'get copyright att
         For Each attrib As Object In System.Reflection.Assembly.GetExecutingAssembly.GetCustomAttributes(False)
@@ -26,7 +26,7 @@ Partial Public Class frmAbout
 
         ' A zero Ticks value, the DateTime default, means no beta date, so lblBeta keeps its empty
         ' designer text. "d" gives the current culture's short date.
-        If frmDocLister.betaDate.Ticks Then lblBeta.Text = __kEnv.libRes.resGetString("#BetaText", _
+        If frmDocLister.betaDate.Ticks Then lblBeta.Text = syvaFen.KnowEnv.libRes.resGetString("#BetaText", _
                                                                                       Format(frmDocLister.betaDate, "d"))
 
     End Sub

@@ -33,15 +33,15 @@ Public Class frmConfig
 			"dbPath, dbName, dbPassword, dbServer, " & _
 			"dbUser, EditorAutomApproveOnStore, EditorAutomCompleteOnStore, SearchMinFulltextLength, EditorStartTab, " & _
 			"ViewerStartTab, " & _
-			"FieldTitle, " & _
+			"CategoryTitle, " & _
 			"identifyUser, userLoginShowLast, UserDataPath, " & _
-		  "dbUserDefault, CopyAttachmentsTo, FieldToDropTexts, FieldToDropURLs, " & _
+		  "dbUserDefault, CopyAttachmentsTo, CatToDropRTFs, CatToDropURLs, " & _
 		  "DeleteDocAllowed, DeleteDocAsk, " & _
 		  "TitleMainWindow, " & _
 		  "AbortHistoryDo, AbortHistorySize, " & _
 			"ContextMenuComplete"
 		' The "dbType=MsSql" argument is passed only when the licDbSqlServer value is false.
-		If __kEnv.libCfg.getConfigValueBool("licDbSqlServer", "") Then
+		If syvaFen.KnowEnv.libCfg.getConfigValueBool("licDbSqlServer", "") Then
 			myHelper = New klvLib.ConfigDlgHelper(klvLib.Config.ConfigSource.csrc_userSpezial, allKeys, "MyStructure, Documents", Nothing)
 		Else
 			myHelper = New klvLib.ConfigDlgHelper(klvLib.Config.ConfigSource.csrc_userSpezial, allKeys, "MyStructure, Documents", _
@@ -55,16 +55,16 @@ Public Class frmConfig
 
 	Private Sub setTooltips()
 
-		set1Tooltip(txtText000, lblText000, "FieldTitle", "000")
-		set1Tooltip(txtText001, lblText001, "FieldTitle", "001")
-		set1Tooltip(txtText002, lblText002, "FieldTitle", "002")
-		set1Tooltip(txtText003, lblText003, "FieldTitle", "003")
-		set1Tooltip(txtText004, lblText004, "FieldTitle", "004")
-		set1Tooltip(txtText005, lblText005, "FieldTitle", "005")
-		set1Tooltip(txtText006, lblText006, "FieldTitle", "006")
-		set1Tooltip(txtText007, lblText007, "FieldTitle", "007")
-		set1Tooltip(txtText008, lblText008, "FieldTitle", "008")
-		set1Tooltip(txtText009, lblText009, "FieldTitle", "009")
+		set1Tooltip(txtText000, lblText000, "CategoryTitle", "000")
+		set1Tooltip(txtText001, lblText001, "CategoryTitle", "001")
+		set1Tooltip(txtText002, lblText002, "CategoryTitle", "002")
+		set1Tooltip(txtText003, lblText003, "CategoryTitle", "003")
+		set1Tooltip(txtText004, lblText004, "CategoryTitle", "004")
+		set1Tooltip(txtText005, lblText005, "CategoryTitle", "005")
+		set1Tooltip(txtText006, lblText006, "CategoryTitle", "006")
+		set1Tooltip(txtText007, lblText007, "CategoryTitle", "007")
+		set1Tooltip(txtText008, lblText008, "CategoryTitle", "008")
+		set1Tooltip(txtText009, lblText009, "CategoryTitle", "009")
 		set1Tooltip(txtMain, lblMain, "TitleMainWindow")
 		set1Tooltip(ckbAutoApp, lblAutoApp, "EditorAutomApproveOnStore")
 		set1Tooltip(ckbAutoCompl, lblAutoCompl, "EditorAutomCompleteOnStore")
@@ -79,7 +79,7 @@ Public Class frmConfig
 	End Sub
 	Private Sub set1Tooltip(ByVal _cntl1 As System.Windows.Forms.Control, ByVal _cntl2 As System.Windows.Forms.Control, ByVal _key As String, Optional ByVal _par As String = "")
 		' _par carries the field number, so the ten field titles can get different texts from the
-		' one "FieldTitle" key.
+		' one "CategoryTitle" key.
 		Dim myTooltip As String = myLibEnv.engineRes.resGetString("#tooltipCfg_" & _key, _par, Nothing, Nothing, Nothing, Nothing, False, True, False)
 		' A missing or empty resource text falls back to the helper's description of the key.
 		If myTooltip Is Nothing OrElse myTooltip = "" Then
@@ -93,16 +93,16 @@ Public Class frmConfig
 	Private Sub setContents()
 		' Setting these controls fires their TextChanged/CheckedChanged handlers, which record a
 		' change only when the value differs from the helper's.
-		txtText000.Text = myHelper.getConfigValueString("FieldTitle", "000")
-		txtText001.Text = myHelper.getConfigValueString("FieldTitle", "001")
-		txtText002.Text = myHelper.getConfigValueString("FieldTitle", "002")
-		txtText003.Text = myHelper.getConfigValueString("FieldTitle", "003")
-		txtText004.Text = myHelper.getConfigValueString("FieldTitle", "004")
-		txtText005.Text = myHelper.getConfigValueString("FieldTitle", "005")
-		txtText006.Text = myHelper.getConfigValueString("FieldTitle", "006")
-		txtText007.Text = myHelper.getConfigValueString("FieldTitle", "007")
-		txtText008.Text = myHelper.getConfigValueString("FieldTitle", "008")
-		txtText009.Text = myHelper.getConfigValueString("FieldTitle", "009")
+		txtText000.Text = myHelper.getConfigValueString("CategoryTitle", "000")
+		txtText001.Text = myHelper.getConfigValueString("CategoryTitle", "001")
+		txtText002.Text = myHelper.getConfigValueString("CategoryTitle", "002")
+		txtText003.Text = myHelper.getConfigValueString("CategoryTitle", "003")
+		txtText004.Text = myHelper.getConfigValueString("CategoryTitle", "004")
+		txtText005.Text = myHelper.getConfigValueString("CategoryTitle", "005")
+		txtText006.Text = myHelper.getConfigValueString("CategoryTitle", "006")
+		txtText007.Text = myHelper.getConfigValueString("CategoryTitle", "007")
+		txtText008.Text = myHelper.getConfigValueString("CategoryTitle", "008")
+		txtText009.Text = myHelper.getConfigValueString("CategoryTitle", "009")
 		txtMain.Text = myHelper.getConfigValueString("TitleMainWindow", "")
 		ckbAutoCompl.Checked = myHelper.getConfigValueBool("EditorAutomCompleteOnStore", "")
 		ckbAutoApp.Checked = myHelper.getConfigValueBool("EditorAutomApproveOnStore", "")
@@ -202,8 +202,8 @@ Public Class frmConfig
 
 	Private Sub setFieldTitle(ByVal _nr As String, ByVal _text As String)
 		' Subkeys "000" to "009" match the "(000)" to "(009)" shown in the labels.
-		If myHelper.getConfigValueString("FieldTitle", _nr) <> _text Then
-			myHelper.doChange("FieldTitle", _nr, _text)
+		If myHelper.getConfigValueString("CategoryTitle", _nr) <> _text Then
+			myHelper.doChange("CategoryTitle", _nr, _text)
 		End If
 	End Sub
 

@@ -20,7 +20,7 @@ Partial Class frmDocEditor
         Me.tctrl_Edit = New System.Windows.Forms.TabControl
         Me.tpg_Enter = New System.Windows.Forms.TabPage
         Me.lst_Text = New System.Windows.Forms.ListBox
-        Me.hteTexter = New klvLib.HtmlEdit
+        Me.hteTexter = New melreLia.melreLia
         Me.tpg_Attachments = New System.Windows.Forms.TabPage
         Me.lbl_AttPathOrig = New System.Windows.Forms.Label
         Me.txt_AttPathOrig = New System.Windows.Forms.TextBox
@@ -126,11 +126,9 @@ Partial Class frmDocEditor
         Me.hteTexter.Anchor = (((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right)
-        Me.hteTexter.html = Nothing
         Me.hteTexter.Location = New System.Drawing.Point(144, 8)
         Me.hteTexter.Name = "hteTexter"
         Me.hteTexter.Size = New System.Drawing.Size(432, 256)
-        Me.hteTexter.styleSheet = "sEdit.css"
         Me.hteTexter.TabIndex = 2
         '
         'tpg_Attachments
@@ -659,7 +657,7 @@ Partial Class frmDocEditor
     Friend WithEvents mnuCxActTexts As System.Windows.Forms.MenuItem
     Friend WithEvents mnuCxActKw As System.Windows.Forms.MenuItem
     Friend WithEvents mnuCxActExperts As System.Windows.Forms.MenuItem
-    Friend WithEvents hteTexter As klvLib.HtmlEdit
+    Friend WithEvents hteTexter As melreLia.melreLia
     Friend WithEvents ContextMenuMaint As System.Windows.Forms.ContextMenu
     Friend WithEvents mnuDumpDoc As System.Windows.Forms.MenuItem
     Friend WithEvents stbP1 As System.Windows.Forms.StatusBarPanel

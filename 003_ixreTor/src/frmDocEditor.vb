@@ -20,10 +20,10 @@ Public Class frmDocEditor
         Me.New()
 
         If _docId <= 0 Then
-            myDoc = New syvaFen.Doc(Main.__libRes.resGetString("#titleNewDoc"), Main.__actUser)
+            myDoc = New syvaFen.Doc(Main.__libRes.resGetString("#titleNewDoc"))
             If Not _initKeyword Is Nothing Then myDoc.addKeyword(_initKeyword.ID)
         Else
-            myDoc = New syvaFen.Doc(_docId, Main.__actUser)
+            myDoc = New syvaFen.Doc(_docId)
         End If
 
         Me.initDocControls()
@@ -92,7 +92,7 @@ Public Class frmDocEditor
         ' A configured start tab outside 0 to TabCount - 1 is ignored.
         If (idx >= 0) And (idx < Me.tctrl_Edit.TabCount) Then Me.tctrl_Edit.SelectedIndex = idx
 
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
 
         txt_Title.Focus()
         ' Alt+T hits the "&Title:" mnemonic and moves focus to txt_Title. RIGHT moves the caret to
@@ -133,8 +133,8 @@ Public Class frmDocEditor
         Dim actCat As Integer
         Dim actCatName As String
         Dim actCatItem As klvLib.ListBoxItemNum
-        For actCat = 0 To Main.__kEnv.maxCategoryInternal
-            actCatName = Main.__kEnv.TextCategory(actCat)
+        For actCat = 0 To syvaFen.KnowEnv.maxCategoryInternal
+            actCatName = syvaFen.KnowEnv.TextCategory(actCat)
             If actCatName <> "" Then
                 actCatItem = New klvLib.ListBoxItemNum(actCatName, actCat)
                 Me.lst_Text.Items.Add(actCatItem)
@@ -157,7 +157,7 @@ Public Class frmDocEditor
     ''' category selected now. Only debriefers' edits are written back to the document.
     ''' </summary>
     Private Sub changeText()
-        Dim actText As String = Me.hteTexter.html
+        Dim actText As String = Me.hteTexter.Rtf
         If actText Is Nothing Then actText = ""
 
         ' lst_Text_lastIndex starts at -1, so the first call, raised when loadCategories selects
@@ -168,12 +168,12 @@ Public Class frmDocEditor
             ' Category 0 gets a text object even when its content is blank. Other categories only
             ' get one once they contain non-blank text.
             If (myDoc.getInternalText(lastSelItem.ID) Is Nothing) And _
-               ((actText.Trim <> "") Or (lastSelItem.ID = 0)) Then
-                myDoc.setInternalText(New syvaFen.Text("html", actText, lastSelItem.ID))
+               ((Me.hteTexter.Text.Trim <> "") Or (lastSelItem.ID = 0)) Then
+                myDoc.setInternalText(New syvaFen.Text(syvaFen.TextType.RTF, actText, lastSelItem.ID))
             ElseIf Not (myDoc.getInternalText(lastSelItem.ID) Is Nothing) Then
                 ' Blanking a category other than 0 removes its text from the document instead of
                 ' storing an empty one.
-                If (actText.Trim = "") _
+                If (Me.hteTexter.Text.Trim = "") _
                       And (lastSelItem.ID <> 0) Then
                     myDoc.removeInternalText(myDoc.getInternalText(lastSelItem.ID))
                 ElseIf myDoc.getInternalText(lastSelItem.ID).Contents <> actText.Trim Then
@@ -188,13 +188,13 @@ Public Class frmDocEditor
         Dim selItem As klvLib.ListBoxItemNum = CType(Me.lst_Text.SelectedItem, klvLib.ListBoxItemNum)
         If Not selItem Is Nothing Then
             If myDoc.getInternalText(selItem.ID) Is Nothing Then
-                Me.hteTexter.html = ""
+                Me.hteTexter.Rtf = ""
             Else
-                Me.hteTexter.html = myDoc.getInternalText(selItem.ID).Contents
+                Me.hteTexter.Rtf = myDoc.getInternalText(selItem.ID).Contents
             End If
         End If
 
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
 
@@ -208,7 +208,7 @@ Public Class frmDocEditor
 
     Private Sub initKeywordsTree()
         Me.tvw_Keywords.Nodes.Clear()
-        Me.tvw_Keywords.Nodes.AddRange(Main.__kEnv.actKeywordTree.getTreeWinGUI)
+        Me.tvw_Keywords.Nodes.AddRange(syvaFen.KnowEnv.actKeywordTree.getTreeWinGUI)
 
     End Sub
 
@@ -239,7 +239,7 @@ Public Class frmDocEditor
                 klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
             End Try
         End If
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     Private Sub btn_KeywordRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_KeywordRemove.Click
@@ -252,9 +252,9 @@ Public Class frmDocEditor
                 klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
             End Try
         Else
-            MsgBox(Main.__kEnv.libRes.resGetString("#pleaseSelect"), MsgBoxStyle.OKOnly, Main.__kEnv.appName)
+            MsgBox(syvaFen.KnowEnv.libRes.resGetString("#pleaseSelect"), MsgBoxStyle.OKOnly, syvaFen.KnowEnv.appName)
         End If
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     Private Sub tvw_Keywords_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvw_Keywords.DoubleClick
@@ -297,7 +297,7 @@ Public Class frmDocEditor
         For Each listboxitem In lbox_ExpertAssoc.Items
             ht.Add(listboxitem.ID, listboxitem)
         Next
-        arAvailUsers = syvaFen.User.getUserList(syvaFen.UserRight.Expert)
+        arAvailUsers = syvaFen.User.getUserList(syvaFen.UserRight.isExpert)
         Dim CurrUser As Integer
         For CurrUser = 0 To arAvailUsers.Length - 1
             If Not ht.ContainsKey(arAvailUsers(CurrUser).UserID) Then
@@ -332,7 +332,7 @@ Public Class frmDocEditor
                 klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
             End Try
         End If
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     Private Sub btn_ExpertAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_ExpertAdd.Click
@@ -345,7 +345,7 @@ Public Class frmDocEditor
                 klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
             End Try
         End If
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     Private Sub lbox_ExpertAssoc_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbox_ExpertAssoc.DoubleClick
@@ -375,7 +375,7 @@ Public Class frmDocEditor
 
     Private Sub btn_AttAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_AttAdd.Click
         If Me.txt_Attachment.Text = "" Then
-            MsgBox(Main.__kEnv.libRes.resGetString("#errNothingToAdd"), MsgBoxStyle.OKOnly, Main.__kEnv.appName)
+            MsgBox(syvaFen.KnowEnv.libRes.resGetString("#errNothingToAdd"), MsgBoxStyle.OKOnly, syvaFen.KnowEnv.appName)
             Exit Sub
         End If
 
@@ -407,7 +407,7 @@ Public Class frmDocEditor
                 If usedPath Then
                     queryAddAttachment &= IIf(queryAddAttachment = "", "", Chr(13) & Chr(10)) & Main.__libRes.resGetString("#errAttPathAlreadyEx")
                 End If
-                resp = MsgBox(queryAddAttachment & Chr(13) & Chr(10) & Main.__libRes.resGetString("#askAddAttAnyway") & " ?", MsgBoxStyle.YesNoCancel, Main.__kEnv.appName)
+                resp = MsgBox(queryAddAttachment & Chr(13) & Chr(10) & Main.__libRes.resGetString("#askAddAttAnyway") & " ?", MsgBoxStyle.YesNoCancel, syvaFen.KnowEnv.appName)
                 If resp = MsgBoxResult.Cancel Or resp = MsgBoxResult.No Then
                     Exit Sub
                 End If
@@ -418,12 +418,12 @@ Public Class frmDocEditor
                 newFileInfo = New System.IO.FileInfo(Me.txt_Attachment.Text)
                 Me.txt_Attachment.Text = newFileInfo.FullName
             Else
-                MsgBox(Main.__kEnv.libRes.resGetString("#errFileNotExists"), MsgBoxStyle.OKOnly, Main.__kEnv.appName)
+                MsgBox(syvaFen.KnowEnv.libRes.resGetString("#errFileNotExists"), MsgBoxStyle.OKOnly, syvaFen.KnowEnv.appName)
                 Exit Sub
             End If
             firstFreeAttCategory = getFirstFreeAttCategory()
             If firstFreeAttCategory = 0 Then
-                MsgBox(Main.__kEnv.libRes.resGetString("#errNoAttCatAvailable"), MsgBoxStyle.OKOnly, Main.__kEnv.appName)
+                MsgBox(syvaFen.KnowEnv.libRes.resGetString("#errNoAttCatAvailable"), MsgBoxStyle.OKOnly, syvaFen.KnowEnv.appName)
                 Exit Sub
             End If
             ' An empty title is stored as "???".
@@ -434,7 +434,7 @@ Public Class frmDocEditor
             klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
         End Try
         showAttFieldsFromList()
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     ''' <summary>
@@ -482,7 +482,7 @@ Public Class frmDocEditor
             End Try
         End If
         showAttFieldsFromList()
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     ''' <summary>
@@ -500,7 +500,7 @@ Public Class frmDocEditor
                     Me.lst_Attachments.Items.Item(Me.lst_Attachments.SelectedIndex) = actAtt
                 End If
                 If (actAtt.ContentsFile <> Me.txt_Attachment.Text) Then
-                    MsgBox(Main.__kEnv.libRes.resGetString("#errAttPathReadonly"), MsgBoxStyle.OKOnly, Main.__kEnv.appName)
+                    MsgBox(syvaFen.KnowEnv.libRes.resGetString("#errAttPathReadonly"), MsgBoxStyle.OKOnly, syvaFen.KnowEnv.appName)
                     Exit Sub
                 End If
             Catch ex As Exception
@@ -543,7 +543,7 @@ Public Class frmDocEditor
                 Dim actAtt As syvaFen.Text = CType(Me.lst_Attachments.SelectedItem, syvaFen.Text)
                 ' When CopyAttachmentsTo is configured and the attachment still points at its
                 ' original file, a message is shown instead of opening it.
-                If Main.__kEnv.libCfg.getConfigValueString("CopyAttachmentsTo") <> "" And actAtt.ContentsFile = actAtt.ContentsFileOrig Then
+                If syvaFen.KnowEnv.libCfg.getConfigValueString("CopyAttachmentsTo") <> "" And actAtt.ContentsFile = actAtt.ContentsFileOrig Then
                     klvLib.MsgViewer.viewMsgWinGUI(Main.__libRes.resGetString("#errLinkAttIsOrig"), "", Main.__klvLibEnv.appName)
                 Else
                     ' Opens the file with the program Windows associates with it.
@@ -612,7 +612,7 @@ Public Class frmDocEditor
 
         If Me.ckbCompleted.Checked Or Not debrieferMode Then
             Me.txt_Title.Enabled = False
-            Me.hteTexter.viewOnly = True
+            Me.hteTexter.ReadOnlyy = True
             Me.btn_KeywordRemove.Enabled = False
             Me.btn_KeywordAdd.Enabled = False
             Me.tvw_Keywords.Enabled = False
@@ -629,7 +629,7 @@ Public Class frmDocEditor
             Me.txt_AttTitle.Enabled = False
         Else
             Me.txt_Title.Enabled = True
-            Me.hteTexter.viewOnly = False
+            Me.hteTexter.ReadOnlyy = False
             Me.btn_KeywordRemove.Enabled = True
             Me.btn_KeywordAdd.Enabled = True
             Me.tvw_Keywords.Enabled = True
@@ -651,30 +651,30 @@ Public Class frmDocEditor
         Try
             Me.EnableDisableControls()
             If Me.ckbApproved.Checked Then
-                myDoc.DocStatus = syvaFen.DocStatus.docApproved
+                myDoc.DocStatus = syvaFen.DocStatus.Released
             Else
                 ' Unchecking Approved falls back to Completed, not to in-process.
-                myDoc.DocStatus = syvaFen.DocStatus.docCompleted ' no automatic downgrading to "un-completed"
+                myDoc.DocStatus = syvaFen.DocStatus.Completed ' no automatic downgrading to "un-completed"
             End If
 
         Catch ex As Exception
             klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
         End Try
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
     Private Sub ckbCompleted_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbCompleted.CheckedChanged
         Try
             Me.EnableDisableControls()
             If Me.ckbCompleted.Checked Then
-                myDoc.DocStatus = syvaFen.DocStatus.docCompleted
+                myDoc.DocStatus = syvaFen.DocStatus.Completed
             Else
-                myDoc.DocStatus = syvaFen.DocStatus.docInProcess
+                myDoc.DocStatus = syvaFen.DocStatus.UnderConstruction
             End If
         Catch ex As Exception
             klvLib.FormHelperGUI.FormAbort(Me, "#errAbortEditor", ex)
         End Try
-        statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+        statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
     End Sub
 
 #End Region
@@ -692,16 +692,16 @@ Public Class frmDocEditor
             Exit Sub
         End If
         ' Text drops are not allowed for this form, so only files and URLs are accepted.
-        draghelper_DragEnter("frmDocEditor/form", Main.__kEnv.libCfg, sender, e, True, False)
+        draghelper_DragEnter("frmDocEditor/form", syvaFen.KnowEnv.libCfg, sender, e, True, False)
     End Sub
 
     Private Sub frmDocEditor_DragDrop(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragDrop
         Dim dropTarget As itemDropped
-        dropTarget = draghelper_DragDrop("frmDocEditor/form", Me.myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg, sender, e, True, False, Me.hteTexter)
+        dropTarget = draghelper_DragDrop("frmDocEditor/form", Me.myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg, sender, e, True, False, Me.hteTexter)
         If dropTarget = itemDropped.idpAttachment Then
             Me.initAttachments()
-            statusbar_FillFromDoc(stbDoc, myDoc, Main.__kEnv.libRes, Main.__kEnv.libCfg)
+            statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
             Me.tctrl_Edit.SelectedIndex = 1
         ElseIf dropTarget = itemDropped.idpURL Then
             Me.tctrl_Edit.SelectedIndex = 0
@@ -712,8 +712,8 @@ Public Class frmDocEditor
                                            ByVal _sender As Object, ByVal _e As System.Windows.Forms.DragEventArgs, _
                                            Optional ByVal _allowURL As Boolean = False, Optional ByVal _allowText As Boolean = False)
         Dim catURL As Integer, catText As Integer
-        catURL = draghelper_getDropCat(_allowURL, "FieldToDropURLs", _cfg)
-        catText = draghelper_getDropCat(_allowText, "FieldToDropTexts", _cfg)
+        catURL = draghelper_getDropCat(_allowURL, "CatToDropURLs", _cfg)
+        catText = draghelper_getDropCat(_allowText, "CatToDropRTFs", _cfg)
 
         ' File drops take priority and need the Link effect. URLs also need Link, text needs Copy.
         ' URL and text drops also need a valid configured category.
@@ -740,8 +740,8 @@ Public Class frmDocEditor
         Dim cat As Integer = _cfg.getConfigValueInt(_configKey)
         ' A category counts as valid only if it lies within 0 to maxCategoryInternal and has a
         ' name.
-        If (cat < 0 Or cat > syvaFen.KnowEnv.current(False).maxCategoryInternal) _
-              OrElse ("" = syvaFen.KnowEnv.current(False).TextCategory(cat)) Then
+        If (cat < 0 Or cat > syvaFen.KnowEnv.maxCategoryInternal) _
+              OrElse ("" = syvaFen.KnowEnv.TextCategory(cat)) Then
             Return -1
         End If
         Return cat
@@ -752,13 +752,13 @@ Public Class frmDocEditor
                                                ByVal _sender As Object, ByVal _e As System.Windows.Forms.DragEventArgs, _
                                                Optional ByVal _allowURL As Boolean = False, _
                                                Optional ByVal _allowText As Boolean = False, _
-                                               Optional ByVal _HtmlEditor As klvLib.HtmlEdit = Nothing) _
+                                               Optional ByVal _HtmlEditor As melreLia.melreLia = Nothing) _
                As itemDropped
         ' Stays at the enum's zero value when nothing was handled or an error was shown.
         Dim result As itemDropped = Nothing
         Dim catURL As Integer, catText As Integer
-        catURL = draghelper_getDropCat(_allowURL, "FieldToDropURLs", _cfg)
-        catText = draghelper_getDropCat(_allowText, "FieldToDropTexts", _cfg)
+        catURL = draghelper_getDropCat(_allowURL, "CatToDropURLs", _cfg)
+        catText = draghelper_getDropCat(_allowText, "CatToDropRTFs", _cfg)
         Dim doc As syvaFen.Doc = _doc
 
         Try
@@ -782,15 +782,15 @@ Public Class frmDocEditor
                 Dim uriText As String = reader.ReadToEnd.Replace(Chr(0), "")
                 Dim html As String
 
-                html = "<A href=""" & uriText & """>" & uriText & "</A>"
+                html = uriText
 
                 ' With an editor, the link is inserted into the open text. Without one, the link
                 ' becomes the whole text of the configured URL category.
                 If _HtmlEditor Is Nothing Then
-                    Dim newText As New syvaFen.Text("html", html, catURL)
+                    Dim newText As New syvaFen.Text(syvaFen.TextType.RTF, html, catURL)
                     doc.setInternalText(newText)
                 Else
-                    _HtmlEditor.insertHtml("<BR/>" & html)
+                    _HtmlEditor.Controls.OfType(Of RichTextBox)().First().SelectedText = vbCrLf & html
                 End If
                 result = itemDropped.idpURL
             ElseIf (_e.Data.GetDataPresent("HTML Format") Or _e.Data.GetDataPresent("Text")) And (0 <= catText) Then
@@ -803,12 +803,8 @@ Public Class frmDocEditor
                     dropText = klvLib.FormsHelperHTML.stripHtml(dataStr, "*")
                 Else
                     dropText = CType(_e.Data.GetData("Text"), String)
-                    ' <BR/> tag is inserted if any LF/CR is detected. It's not added to already present <BR/> tags
-                    dropText = dropText.Replace(Chr(13) & Chr(10), "<BR/>")
-                    dropText = dropText.Replace(Chr(13), "<BR/>")
-                    dropText = dropText.Replace(Chr(10), "<BR/>")
                 End If
-                Dim newText As New syvaFen.Text("html", dropText, catText)
+                Dim newText As New syvaFen.Text(syvaFen.TextType.RTF, dropText, catText)
                 doc.setInternalText(newText)
                 ' The drop handler of this form does not refresh the editor for text drops.
                 result = itemDropped.idpText
@@ -854,8 +850,8 @@ Public Class frmDocEditor
         If frmDocLister.isAcredited Then
             Dim _licCheckHiddenData As String = "Betimiime"
             Dim eventLog1 As New EventLog
-            eventLog1.Source = Main.__kEnv.appName
-            eventLog1.WriteEntry(Main.__kEnv.libRes.resGetString("#" & _licCheckHiddenData.Substring(0, 3) & "aL" & _licCheckHiddenData.Substring(3, 3) & "tT" & _licCheckHiddenData.Substring(6, 3)))
+            eventLog1.Source = syvaFen.KnowEnv.appName
+            eventLog1.WriteEntry(syvaFen.KnowEnv.libRes.resGetString("#" & _licCheckHiddenData.Substring(0, 3) & "aL" & _licCheckHiddenData.Substring(3, 3) & "tT" & _licCheckHiddenData.Substring(6, 3)))
             klvLib.klvLibEnv.AbortApp("#" & _licCheckHiddenData.Substring(0, 3) & "aL" & _licCheckHiddenData.Substring(3, 3) & "tT" & _licCheckHiddenData.Substring(6, 3))
         End If
 
@@ -877,9 +873,9 @@ Public Class frmDocEditor
             ' EditorAutomApproveOnStore gets Approved. Otherwise either setting gives Completed.
             If myDoc.DocID <= 0 Then
                 If Main.__actUser.isApprover And Main.__libCfg.getConfigValueBool("EditorAutomApproveOnStore") Then
-                    myDoc.DocStatus = syvaFen.DocStatus.docApproved
+                    myDoc.DocStatus = syvaFen.DocStatus.Released
                 ElseIf Main.__libCfg.getConfigValueBool("EditorAutomApproveOnStore") Or Main.__libCfg.getConfigValueBool("EditorAutomCompleteOnStore") Then
-                    myDoc.DocStatus = syvaFen.DocStatus.docCompleted
+                    myDoc.DocStatus = syvaFen.DocStatus.Completed
                 End If
             End If
 
@@ -927,8 +923,8 @@ Public Class frmDocEditor
         If frmDocLister.isAcredited Then
             Dim _licCheckHiddenData As String = "Betimiime"
             Dim eventLog1 As New EventLog
-            eventLog1.Source = Main.__kEnv.appName
-            eventLog1.WriteEntry(Main.__kEnv.libRes.resGetString("#" & _licCheckHiddenData.Substring(0, 3) & "aL" & _licCheckHiddenData.Substring(3, 3) & "tT" & _licCheckHiddenData.Substring(6, 3)))
+            eventLog1.Source = syvaFen.KnowEnv.appName
+            eventLog1.WriteEntry(syvaFen.KnowEnv.libRes.resGetString("#" & _licCheckHiddenData.Substring(0, 3) & "aL" & _licCheckHiddenData.Substring(3, 3) & "tT" & _licCheckHiddenData.Substring(6, 3)))
             klvLib.klvLibEnv.AbortApp("#" & _licCheckHiddenData.Substring(0, 3) & "aL" & _licCheckHiddenData.Substring(3, 3) & "tT" & _licCheckHiddenData.Substring(6, 3))
         End If
     End Sub
@@ -940,7 +936,7 @@ Public Class frmDocEditor
     Private Sub mnuDumpDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDumpDoc.Click
         Dim s As String
         s = "##########################################################################" & vbCrLf
-        s += myDoc.dump("DocumentDump")
+        s += myDoc.dump("DocumentDump", "")
 
         Dim ar() As syvaFen.Text = myDoc.getInternalTextList
         For Each itm As syvaFen.Text In ar

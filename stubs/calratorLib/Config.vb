@@ -39,11 +39,12 @@ Public Class Config
                                                    "userLoginShowLast", "UserDataPath", "dbUserDefault", "AbortHistoryDo", "AbortHistorySize"}
             Dim myType As ConfigValueType = ConfigValueType.CvString
             Dim myDefault As String = ""
-            If myName = "dbType" Then myDefault = "SQLite"
+            Dim myChoices As String = ""
+            If myName = "dbType" Then myDefault = "SQLite" : myChoices = "SQLite, MsSql"
             If myName = "userLoginShowLast" Or myName = "AbortHistoryDo" Then myType = ConfigValueType.CvBoolean : myDefault = "false"
             If myName = "AbortHistorySize" Then myType = ConfigValueType.CvInteger : myDefault = "10"
             addKey(New ConfigKey(myName, False, False, myType, ConfigCheckType.CcNoCheck, ConfigSource.csLocalFile, myDefault,
-                                 "Framework setting '" & myName & "', kept in " & _localFile, "", "Framework", "", ""))
+                                 "Framework setting '" & myName & "', kept in " & _localFile, "", "Framework", myChoices, ""))
         Next
         For Each myKey As ConfigKey In _appKeys
             addKey(myKey)
