@@ -6,11 +6,13 @@ Imports System.IO
 ''' </summary>
 Public Module TestEnv
     Public DataDir As String
+    Public DbFile As String
 
     Public Sub start(Optional ByVal _login As Boolean = True, Optional ByVal _localSettings As String = "dbUserDefault=TestUser")
         DataDir = Path.Combine(Path.GetTempPath(), "syvaFenTest" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(DataDir)
         File.WriteAllText(Path.Combine(DataDir, "syvaFen.settings"), _localSettings)
+        DbFile = Path.Combine(DataDir, "syvaFen.sqlite")
         restart(_login)
     End Sub
 
@@ -21,10 +23,10 @@ Public Module TestEnv
         If _login Then syvaFen.KnowEnv.requestLogin(Nothing)
     End Sub
 
-    ''' <summary>Rows of a SELECT on the test database, run apart from the core.</summary>
+    ''' <summary>Rows of a SELECT on the test database (DbFile), run apart from the core.</summary>
     Public Function rows(ByVal _sql As String) As DataTable
         Dim myTab As New DataTable
-        Using myConn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(DataDir, "syvaFen.sqlite") & ";Version=3;")
+        Using myConn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & DbFile & ";Version=3;")
             myConn.Open()
             Using myAdapter As New Mono.Data.Sqlite.SqliteDataAdapter(_sql, myConn)
                 myAdapter.Fill(myTab)

@@ -24,6 +24,7 @@ Public Class ixreTorTests
     Private Sub start(Optional _settings As String = "dbUserDefault=TestUser", Optional _reply As Action(Of Form) = Nothing)
         If Not Directory.Exists(Dir) Then Directory.CreateDirectory(Dir) : File.WriteAllText(Path.Combine(Dir, App & ".settings"), _settings)
         Environment.SetEnvironmentVariable("CALRATORLIB_DATA", Dir)
+        TestEnv.DbFile = Path.Combine(Dir, App & ".sqlite")
         Lister = New frmDocLister
         withDialogs(Sub() Main.start(Lister), If(_reply Is Nothing, {}, {_reply}))
         Lister.Show()
@@ -61,21 +62,6 @@ Public Class ixreTorTests
         Assert.Null(myUnexpected)
         Assert.Empty(myQueue)
     End Sub
-
-    Private Function rows(_sql As String) As DataTable
-        Dim myTab As New DataTable
-        Using myConn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(Dir, App & ".sqlite") & ";Version=3;")
-            myConn.Open()
-            Using myAdapter As New Mono.Data.Sqlite.SqliteDataAdapter(_sql, myConn)
-                myAdapter.Fill(myTab)
-            End Using
-        End Using
-        Return myTab
-    End Function
-
-    Private Function count(_sql As String) As Long
-        Return CLng(rows("SELECT count(*) FROM " & _sql).Rows(0)(0))
-    End Function
 
     Private Sub storeDoc(_title As String, _text As String)
         Dim myDoc As New syvaFen.Doc(_title)
