@@ -63,13 +63,6 @@ Public Class Config
         myKeys(_key.Name) = _key
     End Sub
 
-    ''' <summary>All keys, the framework's first.</summary>
-    Public ReadOnly Property Keys() As ICollection(Of ConfigKey)
-        Get
-            Return myKeys.Values
-        End Get
-    End Property
-
     ''' <summary>The key of that name, or Nothing.</summary>
     Public Function getKey(ByVal _key As String) As ConfigKey
         If Not myKeys.ContainsKey(_key) Then Return Nothing
@@ -138,14 +131,12 @@ Public Class Config
 End Class
 
 ''' <summary>
-''' Describes one setting: name, whether it has items (e.g. "000" to "009"), type, check, where it
-''' lives, its default, description, category and the offered values and items.
+''' Describes one setting: name, whether it has items (e.g. "000" to "009"), where it lives, its
+''' default, description, category and the offered values and items (the stand-in checks no types).
 ''' </summary>
 Public Class ConfigKey
     Public ReadOnly Name As String
     Public ReadOnly HasItems As Boolean
-    Public ReadOnly ValueType As Config.ConfigValueType
-    Public ReadOnly CheckType As Config.ConfigCheckType
     Public ReadOnly Source As Config.ConfigSource
     Public ReadOnly DefaultValue As String
     Public ReadOnly Description As String
@@ -159,8 +150,6 @@ Public Class ConfigKey
                    ByVal _valueChoices As String, ByVal _itemChoices As String)
         Name = _name
         HasItems = _hasItems
-        ValueType = _valueType
-        CheckType = _checkType
         Source = _source
         DefaultValue = _default
         Description = _description

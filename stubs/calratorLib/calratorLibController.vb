@@ -22,7 +22,6 @@ Public Class calratorLibController
                    ByVal _options As ConfigOptions, ByVal _appName As String, ByVal _appWWW As String,
                    ByVal _dbInitType As DbRowInitType, ByVal _createDb As Boolean,
                    ByVal _metaData As ArrayList, ByVal _userMeta As SortedList)
-        calratorLibEnvironment.myMainForm = _mainForm
         calratorLibEnvironment.myAppName = _appName
         calratorLibEnvironment.myRes = New ResourceMgr
         Dim myDataDir As String = calratorLibEnvironment.dataDirectory(_appName)
@@ -59,7 +58,6 @@ Public Class calratorLibEnvironment
     Public Shared myDbRow As DbRow = Nothing
     Public Shared myDbLongTextEngine As DbLongTextEngine = Nothing
     Public Shared myAppName As String = ""
-    Public Shared myMainForm As Form = Nothing
 
     ''' <summary>
     ''' The data folder: the environment variable CALRATORLIB_DATA, else the application's folder
@@ -94,11 +92,9 @@ Public Class calratorLibEnvironment
     End Property
 End Class
 
+''' <summary>The stand-in takes no options.</summary>
 Public Class ConfigOptions
-    Private myReadOnly As Boolean
-
     Public Sub New(ByVal _readOnly As Boolean)
-        myReadOnly = _readOnly
     End Sub
 End Class
 
