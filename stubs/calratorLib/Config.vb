@@ -88,12 +88,21 @@ Public Class Config
     End Function
 
     Public Function getConfigValueInt(ByVal _key As String, Optional ByVal _item As String = "") As Integer
-        Return CInt(Val(getConfigValueString(_key, _item)))
+        Return toInt(getConfigValueString(_key, _item))
     End Function
 
     Public Function getConfigValueBool(ByVal _key As String, Optional ByVal _item As String = "") As Boolean
-        Dim myValue As String = getConfigValueString(_key, _item).Trim
-        Return myValue <> "" AndAlso CBool(myValue)
+        Return toBool(getConfigValueString(_key, _item))
+    End Function
+
+    ''' <summary>A stored value as number; "" counts as 0.</summary>
+    Friend Shared Function toInt(ByVal _value As String) As Integer
+        Return CInt(Val(_value))
+    End Function
+
+    ''' <summary>A stored value as boolean ("true", "1", ...); "" counts as False.</summary>
+    Friend Shared Function toBool(ByVal _value As String) As Boolean
+        Return _value.Trim <> "" AndAlso CBool(_value.Trim)
     End Function
 
     ''' <summary>The stored values of a key, one per item.</summary>

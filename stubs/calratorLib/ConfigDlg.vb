@@ -39,12 +39,11 @@ Public Class ConfigDlgHelper
     End Function
 
     Public Function getConfigValueInt(ByVal _key As String, ByVal _item As String) As Integer
-        Return CInt(Val(getConfigValueString(_key, _item)))
+        Return Config.toInt(getConfigValueString(_key, _item))
     End Function
 
     Public Function getConfigValueBool(ByVal _key As String, ByVal _item As String) As Boolean
-        Dim myValue As String = getConfigValueString(_key, _item).Trim
-        Return myValue <> "" AndAlso CBool(myValue)
+        Return Config.toBool(getConfigValueString(_key, _item))
     End Function
 
     Public Function getKeyDescription(ByVal _key As String) As String

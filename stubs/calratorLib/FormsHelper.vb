@@ -114,10 +114,15 @@ Public Module FormHelperGUI
         none = 0
     End Enum
 
-    Private Function userConfigFile(ByVal _form As Form) As String
+    ''' <summary>The folder of the setting UserDataPath, else the data folder.</summary>
+    Friend Function userDataDirectory() As String
         Dim myDir As String = calratorLibEnvironment.myConfig.getConfigValueString("UserDataPath")
         If myDir = "" Then myDir = calratorLibEnvironment.dataDirectory(calratorLibEnvironment.myAppName)
-        Return Path.Combine(myDir, _form.Name & ".form")
+        Return myDir
+    End Function
+
+    Private Function userConfigFile(ByVal _form As Form) As String
+        Return Path.Combine(userDataDirectory(), _form.Name & ".form")
     End Function
 
     ''' <summary>
@@ -196,9 +201,7 @@ Public Class Helper
     ''' </summary>
     Public Shared Sub writeFileFromString(ByVal _fileName As String, ByVal _text As String, ByVal _append As Boolean)
         If Not Path.IsPathRooted(_fileName) Then
-            Dim myDir As String = calratorLibEnvironment.myConfig.getConfigValueString("UserDataPath")
-            If myDir = "" Then myDir = calratorLibEnvironment.dataDirectory(calratorLibEnvironment.myAppName)
-            _fileName = Path.Combine(myDir, _fileName)
+            _fileName = Path.Combine(FormHelperGUI.userDataDirectory(), _fileName)
         End If
         If _append Then File.AppendAllText(_fileName, _text) Else File.WriteAllText(_fileName, _text)
     End Sub
