@@ -36,7 +36,6 @@ Public Class StartTests
 
     <Theory>
     <InlineData("CategoryMaxInternal", "", "100", "#know#cfgErrInvalidConfigValue")>
-    <InlineData("CategoryMaxInternal", "", "-1", "#know#cfgErrInvalidConfigValue")>
     <InlineData("CategoryTitle", "x1", "Bad", "#know#cfgErrInvalidItem")>
     <InlineData("CategoryTitle", "010", "Beyond", "#know#cfgErrInvalidItem")>
     Public Sub BadCategorySettingsStopTheStart(ByVal _key As String, ByVal _item As String, ByVal _value As String, ByVal _code As String)

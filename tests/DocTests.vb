@@ -24,7 +24,7 @@ Public Class DocTests
         Assert.False(IsDBNull(myRow("docDateCreated")) Or IsDBNull(myRow("docDateChanged")))
         Assert.True(IsDBNull(myRow("docDateReleased")))
         Assert.Equal("D,E", String.Join(",", TestEnv.rows("SELECT uinRole FROM UserInvolved WHERE uinUserSer=1 ORDER BY uinRole").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
-        Assert.Equal(1L, TestEnv.count("KeywordUsage WHERE kwuKeywordSer=1 AND kwuDocumentSer=" & myDoc.DocID))
+        Assert.Equal(1L, TestEnv.count("KeywordUsage WHERE kwuKeywordSer=1 AND kwuDocumentSer=(SELECT docDocumentSer FROM Document)"))
         Assert.Equal(1L, TestEnv.count("LText WHERE ltxSearch LIKE '%pump maintenance%replace the valve seal%' AND ltxExtension='rtf' AND ltxReferenceInfo='000'"))
     End Sub
 

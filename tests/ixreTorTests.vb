@@ -297,7 +297,7 @@ Public Class ixreTorTests
         withDialogs(Sub() ed2.btn_Ok.PerformClick(), OK)
         Assert.Contains("changed by someone else", Seen(1))
         Assert.Equal("C", rows("SELECT docStatus FROM Document").Rows(0)(0))
-        rows("INSERT INTO Users (usrName, usrIsDebriefer, usrIsExpert, usrIsApprover, usrIsAdmin, usrIsDisabled) VALUES ('Deb', 1, 0, 0, 0, 0)")
+        TestEnv.addUser("Deb", "usrIsDebriefer")
         TestEnv.setting("dbUserDefault", "", "Deb")
         start()
         ed = editor(0)

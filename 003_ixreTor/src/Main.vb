@@ -15,7 +15,7 @@ Public Module Main
         Try
             start(myMainForm)
         Catch ex As Exception
-            MessageBox.Show(ex.Message, Reflection.Assembly.GetExecutingAssembly.GetName.Name, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Reflection.Assembly.GetExecutingAssembly.GetName.Name)
             Exit Sub
         End Try
         Application.Run(myMainForm)

@@ -153,7 +153,7 @@ Public Class frmDocEditor
     End Sub
 
     ''' <summary>
-    ''' Saves the editor's HTML into the category selected before, then loads the text of the
+    ''' Saves the editor's RTF into the category selected before, then loads the text of the
     ''' category selected now. Only debriefers' edits are written back to the document.
     ''' </summary>
     Private Sub changeText()
@@ -790,7 +790,7 @@ Public Class frmDocEditor
                     Dim newText As New syvaFen.Text(syvaFen.TextType.RTF, html, catURL)
                     doc.setInternalText(newText)
                 Else
-                    _HtmlEditor.Controls.OfType(Of RichTextBox)().First().SelectedText = vbCrLf & html
+                    CType(_HtmlEditor.Controls("rtbBox"), RichTextBox).SelectedText = vbCrLf & html
                 End If
                 result = itemDropped.idpURL
             ElseIf (_e.Data.GetDataPresent("HTML Format") Or _e.Data.GetDataPresent("Text")) And (0 <= catText) Then

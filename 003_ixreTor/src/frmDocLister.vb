@@ -31,7 +31,9 @@ Public Class frmDocLister
         ClientSize = New Size(640, 420)
         MinimumSize = New Size(480, 300)
         AllowDrop = True
-        Dim lblSearch As New Label With {.Text = "Full text:", .TextAlign = ContentAlignment.MiddleLeft}
+        Dim lblSearch As New Label
+        lblSearch.Text = "Full text:"
+        lblSearch.TextAlign = ContentAlignment.MiddleLeft
         lblSearch.SetBounds(8, 10, 64, 22)
         txtSearch.SetBounds(76, 10, 460, 22)
         txtSearch.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
@@ -75,14 +77,18 @@ Public Class frmDocLister
             MsgBox(Main.__libRes.resGetString("#errSearchTooShort", CStr(myMin)), MsgBoxStyle.OkOnly, syvaFen.KnowEnv.appName)
             Exit Sub
         End If
-        Dim myResult As syvaFen.DocSearchResult = syvaFen.DocSearchResult.searchDocs(Nothing, If(myText = "", Nothing, myText), False, 0,
+        Dim myResult As syvaFen.DocSearchResult = syvaFen.DocSearchResult.searchDocs(Nothing, IIf(myText = "", Nothing, myText), False, 0,
                                                                                     syvaFen.DocStatus.Unknown, syvaFen.DocSearchResult.ResultOrder.Title)
         lvwDocs.BeginUpdate()
         lvwDocs.Items.Clear()
         For Each myRow As DataRow In myResult.DataTab.Rows
             Dim myItem As New ListViewItem(CStr(myRow("Title")))
             myItem.SubItems.Add(syvaFen.Doc.getDocStatusAsText(syvaFen.Doc.getDocStatusFromFlag(CStr(myRow("Status")))))
-            myItem.SubItems.Add(If(IsDBNull(myRow("DateChanged")), "", CDate(myRow("DateChanged")).ToString("g")))
+            If IsDBNull(myRow("DateChanged")) Then
+                myItem.SubItems.Add("")
+            Else
+                myItem.SubItems.Add(CDate(myRow("DateChanged")).ToString("g"))
+            End If
             myItem.Tag = CLng(myRow("DocID"))
             lvwDocs.Items.Add(myItem)
         Next
@@ -100,10 +106,19 @@ Public Class frmDocLister
         Return 0
     End Function
 
-    ''' <summary>Opens the editor made by _newEditor, then lists the documents again.</summary>
-    Private Sub openEditor(ByVal _newEditor As Func(Of frmDocEditor))
+    ''' <summary>
+    ''' Opens the editor on _doc, else on the stored document _docId (0 for a new one), then lists
+    ''' the documents again.
+    ''' </summary>
+    Private Sub openEditor(ByVal _docId As Long, Optional ByVal _doc As syvaFen.Doc = Nothing)
         Try
-            Using myEditor As frmDocEditor = _newEditor()
+            Dim myEditor As frmDocEditor
+            If _doc Is Nothing Then
+                myEditor = New frmDocEditor(_docId)
+            Else
+                myEditor = New frmDocEditor(_doc)
+            End If
+            Using myEditor
                 myEditor.ShowDialog(Me)
             End Using
             ' Mono leaves the owner disabled when a modal form disposes itself, as the editor's OK
@@ -116,12 +131,12 @@ Public Class frmDocLister
     End Sub
 
     Private Sub btnNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNew.Click
-        openEditor(Function() New frmDocEditor(0))
+        openEditor(0)
     End Sub
 
     Private Sub btnEdit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnEdit.Click, lvwDocs.DoubleClick
         Dim myDocID As Long = selectedDocID()
-        If myDocID > 0 Then openEditor(Function() New frmDocEditor(myDocID))
+        If myDocID > 0 Then openEditor(myDocID)
     End Sub
 
     ''' <summary>
@@ -164,6 +179,6 @@ Public Class frmDocLister
     Private Sub frmDocLister_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles MyBase.DragDrop
         Dim myDoc As New syvaFen.Doc(Main.__libRes.resGetString("#titleNewDoc"))
         Dim myDropped As itemDropped = frmDocEditor.draghelper_DragDrop("frmDocLister/form", myDoc, Main.__libRes, Main.__libCfg, sender, e, True, True)
-        If myDropped <> 0 Then openEditor(Function() New frmDocEditor(myDoc))
+        If myDropped <> 0 Then openEditor(0, myDoc)
     End Sub
 End Class

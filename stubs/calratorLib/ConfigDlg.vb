@@ -20,9 +20,12 @@ Public Class ConfigDlgHelper
             If myKey IsNot Nothing Then Keys.Add(myKey)
         Next
         ' Keys of the categories named first (in that order), then the others as given.
-        Dim myCategories As List(Of String) = _categories.Split(","c).Select(Function(c) c.Trim).ToList
-        Dim myRank = Function(k As ConfigKey) If(myCategories.Contains(k.Category), myCategories.IndexOf(k.Category), myCategories.Count)
-        Dim mySorted As List(Of ConfigKey) = Keys.OrderBy(myRank).ToList
+        Dim mySorted As New List(Of ConfigKey)
+        For Each myCategory As String In (_categories & ",").Split(","c)
+            For Each myKey As ConfigKey In Keys
+                If (myKey.Category = myCategory.Trim Or myCategory = "") And Not mySorted.Contains(myKey) Then mySorted.Add(myKey)
+            Next
+        Next
         Keys.Clear()
         Keys.AddRange(mySorted)
         If _excluded IsNot Nothing Then myExcluded.AddRange(_excluded)
@@ -54,8 +57,11 @@ Public Class ConfigDlgHelper
 
     ''' <summary>The value choices of a key, without the excluded ones.</summary>
     Friend Function valueChoices(ByVal _key As ConfigKey) As List(Of String)
-        Return _key.ValueChoices.Split(","c).Select(Function(v) v.Trim).Where(
-            Function(v) v <> "" And Not myExcluded.Contains(_key.Name & "=" & v, StringComparer.OrdinalIgnoreCase)).ToList
+        Dim myChoices As New List(Of String)
+        For Each myValue As String In _key.ValueChoices.Replace(" ", "").Split(","c)
+            If myValue <> "" And Not myExcluded.Contains(_key.Name & "=" & myValue) Then myChoices.Add(myValue)
+        Next
+        Return myChoices
     End Function
 
     ''' <summary>Records a change; a value equal to the stored one drops it.</summary>
@@ -85,7 +91,8 @@ End Class
 
 ''' <summary>
 ''' The "Advanced" settings dialog: one grid row per key and item with its value (a list where the
-''' key offers choices) and description. OK hands the changed values to the helper.
+''' key offers choices) and description. OK hands the changed values to the helper. The stand-in
+''' has no read-only view and no source or category columns; its one caller asks for none.
 ''' </summary>
 Public Class ConfigDlgForm
     Inherits Form
@@ -106,15 +113,10 @@ Public Class ConfigDlgForm
         grdKeys.AllowUserToAddRows = False
         grdKeys.AllowUserToDeleteRows = False
         grdKeys.RowHeadersVisible = False
-        grdKeys.ReadOnly = _readOnly
         grdKeys.Columns.Add("Key", "Key")
         grdKeys.Columns.Add("Item", "Item")
         grdKeys.Columns.Add("Value", "Value")
-        grdKeys.Columns.Add("Source", "Source")
-        grdKeys.Columns.Add("Category", "Category")
         grdKeys.Columns.Add("Description", "Description")
-        grdKeys.Columns("Source").Visible = _showSource
-        grdKeys.Columns("Category").Visible = _showCategory
         grdKeys.Columns("Value").Width = 180
         grdKeys.Columns("Description").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         For Each myCol As DataGridViewColumn In grdKeys.Columns
@@ -122,10 +124,10 @@ Public Class ConfigDlgForm
         Next
         For Each myKey As ConfigKey In myHelper.Keys
             Dim myItems() As String = {""}
-            If myKey.HasItems Then myItems = myKey.ItemChoices.Split(","c).Select(Function(i) i.Trim).ToArray
+            If myKey.HasItems Then myItems = myKey.ItemChoices.Replace(" ", "").Split(","c)
             For Each myItem As String In myItems
                 Dim myValue As String = myHelper.getConfigValueString(myKey.Name, myItem)
-                Dim myRow As Integer = grdKeys.Rows.Add(myKey.Name, myItem, myValue, myKey.Source.ToString, myKey.Category, myKey.Description)
+                Dim myRow As Integer = grdKeys.Rows.Add(myKey.Name, myItem, myValue, myKey.Description)
                 Dim myChoices As List(Of String) = myHelper.valueChoices(myKey)
                 If myChoices.Count > 0 Then
                     Dim myCell As New DataGridViewComboBoxCell
@@ -152,7 +154,7 @@ Public Class ConfigDlgForm
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         grdKeys.EndEdit()
         For Each myRow As DataGridViewRow In grdKeys.Rows
-            Dim myValue As String = CStr(If(myRow.Cells("Value").Value, ""))
+            Dim myValue As String = myRow.Cells("Value").Value & ""
             Dim myKey As String = CStr(myRow.Cells("Key").Value), myItem As String = CStr(myRow.Cells("Item").Value)
             If myValue <> myHelper.getConfigValueString(myKey, myItem) Then myHelper.doChange(myKey, myItem, myValue)
         Next

@@ -92,8 +92,10 @@ Public Class DbLongText
                             & "VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", myValues)
             myID = CLng(myDbRow.queryScalar("SELECT last_insert_rowid()"))
         Else
+            ReDim Preserve myValues(6)
+            myValues(6) = myID
             myDbRow.execute("UPDATE LText SET ltxTitle=@p0, ltxContents=@p1, ltxExtension=@p2, ltxReferenceID=@p3, ltxReferenceInfo=@p4, " _
-                            & "ltxSearch=@p5, ltxRev=ltxRev+1 WHERE ltxLTextID=@p6", myValues.Concat({myID}).ToArray)
+                            & "ltxSearch=@p5, ltxRev=ltxRev+1 WHERE ltxLTextID=@p6", myValues)
         End If
     End Sub
 

@@ -165,8 +165,8 @@ Public Class DbRow
         If _value Is Nothing OrElse IsDBNull(_value) Then Return Nothing
         Select Case _meta.Fields(_field).Substring(0, 1)
             Case "b" : Return IIf(CBool(_value), 1L, 0L)
-            Case "n" : Return IIf(CStr(_value) = "", Nothing, CLng(_value))
-            Case "d" : Return IIf(CStr(_value) = "", Nothing, CDate(_value))
+            Case "n" : If CStr(_value) = "" Then Return Nothing Else Return CLng(_value)
+            Case "d" : If CStr(_value) = "" Then Return Nothing Else Return CDate(_value)
             Case Else : Return CStr(_value)
         End Select
     End Function
@@ -255,7 +255,7 @@ Public Class DbRow
                 For Each myJoin As DbMetaJoin In myJoins
                     For Each myPair() As String In {New String() {myJoin.Table1, myJoin.Table2}, New String() {myJoin.Table2, myJoin.Table1}}
                         If myTablesIn.Contains(myPair(1)) And Not myTablesIn.Contains(myPair(0)) _
-                           AndAlso table(myPair(0)).Fields.Keys.Any(Function(f) myNamed.Contains(f)) Then
+                           AndAlso myNamed.Overlaps(table(myPair(0)).Fields.Keys) Then
                             myTablesIn.Add(myPair(0))
                             _from &= ", " & myPair(0)
                             _where = IIf(_where = "", "", "(" & _where & ") AND ") & myJoin.Condition

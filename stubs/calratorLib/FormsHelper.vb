@@ -80,7 +80,9 @@ Public Class MsgViewer
 
     Public Shared Sub viewMsgWinGUI(ByVal _msg As String, ByVal _ex As Exception, ByVal _title As String,
                                     Optional ByVal _severity As MsgSeverity = MsgSeverity.sv_Error)
-        viewMsgWinGUI(_msg, If(_ex Is Nothing, "", _ex.Message), _title, _severity)
+        Dim myDetail As String = ""
+        If _ex IsNot Nothing Then myDetail = _ex.Message
+        viewMsgWinGUI(_msg, myDetail, _title, _severity)
     End Sub
 End Class
 
@@ -143,7 +145,7 @@ Public Module FormHelperGUI
 
     ''' <summary>Saves the form's size and position ("left;top;width;height").</summary>
     Public Sub FormExtractUserConfig(ByVal _form As Form)
-        Dim myBounds As Rectangle = If(_form.WindowState = FormWindowState.Normal, _form.Bounds, _form.RestoreBounds)
+        Dim myBounds As Rectangle = IIf(_form.WindowState = FormWindowState.Normal, _form.Bounds, _form.RestoreBounds)
         File.WriteAllText(userConfigFile(_form), myBounds.Left & ";" & myBounds.Top & ";" & myBounds.Width & ";" & myBounds.Height)
     End Sub
 
@@ -210,19 +212,17 @@ End Class
 Public Class FormsHelperHTML
     ''' <summary>
     ''' The plain text of HTML: the fragment of a clipboard "HTML Format" when marked, line breaks
-    ''' for br, p, div, li and tr, and no tags (all with "*", else the comma-separated tag names
-    ''' given), comments, scripts or styles; entities are decoded.
+    ''' for br, p, div, li and tr, and no tags, comments, scripts or styles; entities are decoded.
+    ''' The stand-in strips all tags, as its one caller asks with "*".
     ''' </summary>
     Public Shared Function stripHtml(ByVal _html As String, ByVal _tags As String) As String
         Dim myText As String = _html
         Dim myFragment As Match = Regex.Match(myText, "<!--StartFragment-->(.*)<!--EndFragment-->", RegexOptions.Singleline)
         If myFragment.Success Then myText = myFragment.Groups(1).Value
-        Dim myNames As String = "[a-z][a-z0-9]*"
-        If _tags.Trim <> "*" Then myNames = "(?:" & String.Join("|", _tags.Split(","c).Select(Function(t) Regex.Escape(t.Trim))) & ")\b"
         myText = Regex.Replace(myText, "<!--.*?-->|<(script|style)\b.*?</\1>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
         myText = Regex.Replace(myText, "[\r\n]+", " ")
         myText = Regex.Replace(myText, "<(br|/p|/div|/li|/tr)\b[^>]*>", vbCrLf, RegexOptions.IgnoreCase)
-        myText = Regex.Replace(myText, "</?" & myNames & "[^>]*>", "", RegexOptions.IgnoreCase)
+        myText = Regex.Replace(myText, "</?[a-z][a-z0-9]*[^>]*>", "", RegexOptions.IgnoreCase)
         Return System.Net.WebUtility.HtmlDecode(myText).Trim
     End Function
 End Class
