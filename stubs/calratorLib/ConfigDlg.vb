@@ -125,10 +125,10 @@ Public Class ConfigDlgForm
         For Each myKey As ConfigKey In myHelper.Keys
             Dim myItems() As String = {""}
             If myKey.HasItems Then myItems = myKey.ItemChoices.Replace(" ", "").Split(","c)
+            Dim myChoices As List(Of String) = myHelper.valueChoices(myKey)
             For Each myItem As String In myItems
                 Dim myValue As String = myHelper.getConfigValueString(myKey.Name, myItem)
                 Dim myRow As Integer = grdKeys.Rows.Add(myKey.Name, myItem, myValue, myKey.Description)
-                Dim myChoices As List(Of String) = myHelper.valueChoices(myKey)
                 If myChoices.Count > 0 Then
                     Dim myCell As New DataGridViewComboBoxCell
                     myCell.Items.AddRange(myChoices.ToArray)

@@ -25,7 +25,7 @@ Public Class DbLongTextEngine
 
     Public Function createLongText(ByVal _title As String, ByVal _contents As String, ByVal _referenceID As Long,
                                    ByVal _referenceInfo As String) As DbLongText
-        Return New DbLongText(myDbRow, 0, _title, _contents, "", _referenceID, _referenceInfo)
+        Return createLongText(_title, _contents, "", _referenceID, _referenceInfo)
     End Function
 
     Public Function loadLongText(ByVal _id As Long) As DbLongText
