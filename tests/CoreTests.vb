@@ -111,6 +111,11 @@ Public Class KeywordTreeTests
         Assert.Equal(1L, TestEnv.count("Keyword WHERE kwdKeywordMixedcase='Project 1' AND kwdKeywordSerSuperior=1"))
         Assert.Equal(0L, TestEnv.count("Keyword WHERE kwdKeywordMixedcase='Product 4'"))
         Assert.Equal(6, KnowEnv.actKeywordTree.getTreeWinGUI().First(Function(n) n.Text = "Clients").Nodes.Count)
+
+        myRoots = KnowEnv.actKeywordTree.getTreeWinGUI()
+        node("Clients").Text = ""
+        KnowEnv.actKeywordTree.updateFromTreeWinGUI(myRoots)
+        Assert.Equal(" > Client One", CType(node("").Nodes(0).Tag, Keyword).HierarchyText)
     End Sub
 
     <Fact>

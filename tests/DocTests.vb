@@ -23,6 +23,7 @@ Public Class DocTests
         Assert.Equal(myDoc.DocID, myRow("docDocumentSer"))
         Assert.False(IsDBNull(myRow("docDateCreated")) Or IsDBNull(myRow("docDateChanged")))
         Assert.True(IsDBNull(myRow("docDateReleased")))
+        Assert.Equal(myRow("docDateCreated"), myDoc.DateCreated)
         Assert.Equal("D,E", String.Join(",", TestEnv.rows("SELECT uinRole FROM UserInvolved WHERE uinUserSer=1 ORDER BY uinRole").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
         Assert.Equal(1L, TestEnv.count("KeywordUsage WHERE kwuKeywordSer=1 AND kwuDocumentSer=(SELECT docDocumentSer FROM Document)"))
         Assert.Equal(1L, TestEnv.count("LText WHERE ltxSearch LIKE '%pump maintenance%replace the valve seal%' AND ltxExtension='rtf' AND ltxReferenceInfo='000'"))
@@ -35,6 +36,7 @@ Public Class DocTests
         myDoc.DocStatus = DocStatus.Released
         myDoc.store()
         Assert.Equal(1L, TestEnv.count("Document WHERE docStatus='R' AND docDateReleased IS NOT NULL"))
+        Assert.Equal(TestEnv.rows("SELECT docDateReleased FROM Document").Rows(0)(0), myDoc.DateReleased)
         Assert.Equal(1L, TestEnv.count("UserInvolved WHERE uinRole='A' AND uinUserSer=1"))
     End Sub
 
@@ -71,6 +73,7 @@ Public Class DocTests
         myDoc.Title = "Pump service"
         myDoc.store()
         Assert.Equal(1L, TestEnv.count("Document WHERE docRev=2 AND docTitle='Pump service'"))
+        Assert.Equal(TestEnv.rows("SELECT docDateChanged FROM Document").Rows(0)(0), myDoc.DateChanged)
         Assert.Equal(1L, TestEnv.count("LText WHERE ltxTitle='Pump service' AND ltxSearch LIKE 'pump service%'"))
 
         myDoc.removeKeyword(1)

@@ -561,8 +561,9 @@ Public Class Doc
             'set last user as debriefer (including search by user)
             associateUser(KnowEnv.actUser.UserID, DocUserRole.Debriefer, True)
             'set last modification date
+            myDateChanged = Now
             nvBase.Add("docDateChanged")
-            nvBase.Add(Now)
+            nvBase.Add(myDateChanged)
         End If
 
         ' Not binds tighter than And, so this reads (status changed) And (status is Released).
@@ -572,8 +573,9 @@ Public Class Doc
         End If
 
         If myDocID = 0 Then
+            myDateCreated = Now
             nvBase.Add("docDateCreated")
-            nvBase.Add(Now)
+            nvBase.Add(myDateCreated)
             nvBase.Add("docRatingValue")                        'first set requires '
             nvBase.Add("0")
             nvBase.Add("docRatingCount")
@@ -613,8 +615,9 @@ Public Class Doc
             alNvBase.Add("docStatus")
             alNvBase.Add(getDocStatusAsFlag(myDocStatus))
             If myDocStatus = DocStatus.Released Then
+                myDateReleased = Now
                 alNvBase.Add("docDateReleased")
-                alNvBase.Add(Now)
+                alNvBase.Add(myDateReleased)
             End If
         End If
 

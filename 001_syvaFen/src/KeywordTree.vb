@@ -48,9 +48,9 @@ Public Class KeywordTree
         Dim kw As Keyword
         For Each kw In Keywords.Values
             If Not kw.myIsDeleted Then
-                ' Texts are cleared first so that an empty text reliably means "not built yet" to
-                ' getHierarchy1Kw.
-                kw.HierarchyText = ""
+                ' Texts are cleared first so that Nothing reliably means "not built yet" to
+                ' getHierarchy1Kw; a root keyword with an empty text gives "".
+                kw.HierarchyText = Nothing
                 admissible.Enqueue(kw)
             End If
         Next
@@ -59,7 +59,7 @@ Public Class KeywordTree
         If admissible.Count > 0 Then kw = CType(admissible.Dequeue, Keyword)
         While Not kw Is Nothing
             Dim hier As String = getHierarchy1Kw(kw)
-            If hier = "" Then
+            If hier Is Nothing Then
                 admissible.Enqueue(kw)
             Else
                 kw.HierarchyText = hier
@@ -71,14 +71,14 @@ Public Class KeywordTree
     End Sub
 
     ''' <summary>
-    ''' Returns "" when the superior's text is not built yet, which tells fillHierarchy to retry.
+    ''' Returns Nothing when the superior's text is not built yet, which tells fillHierarchy to retry.
     ''' Example: superior text "Tools" and own text "Hammer" give "Tools &gt; Hammer".
     ''' </summary>
     Private Function getHierarchy1Kw(ByVal _kw As Keyword) As String
         Dim superiorID As Long = _kw.SuperiorID
         If superiorID = 0 Then Return _kw.Text
         Dim superiorHierarchy As String = CType(Keywords(superiorID), Keyword).HierarchyText
-        If superiorHierarchy = "" Then Return ""
+        If superiorHierarchy Is Nothing Then Return Nothing
         Return superiorHierarchy & " > " & _kw.Text
     End Function
 
