@@ -290,6 +290,8 @@ Public Class ixreTorTests
         ed.btn_Cancel.PerformClick()
         Assert.Equal("R", rows("SELECT docStatus FROM Document").Rows.Cast(Of DataRow).Single()(0))
         Dim myDocID As Long = firstDocID()
+        editor(myDocID).btn_Ok.PerformClick()
+        Assert.Equal("R", rows("SELECT docStatus FROM Document").Rows(0)(0))
         Dim ed1 As frmDocEditor = editor(myDocID), ed2 As frmDocEditor = editor(myDocID)
         ed1.ckbApproved.Checked = False
         ed1.btn_Ok.PerformClick()

@@ -333,6 +333,7 @@ Partial Class frmConfig
 		'txtMinFull
 		'
 		Me.txtMinFull.Location = New System.Drawing.Point(520, 216)
+		Me.txtMinFull.MaxLength = 9
 		Me.txtMinFull.Name = "txtMinFull"
 		Me.txtMinFull.Size = New System.Drawing.Size(40, 20)
 		Me.txtMinFull.TabIndex = 21

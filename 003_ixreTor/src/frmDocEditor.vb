@@ -57,11 +57,11 @@ Public Class frmDocEditor
 
         txt_Title.Text = myDoc.Title
         ' "R" sets both boxes, "C" only Completed, and "-" leaves both clear. Setting Checked here
-        ' raises the CheckedChanged handlers, which also write DocStatus.
+        ' raises the CheckedChanged handlers, which also write DocStatus, so Approved goes last.
         Select Case myDoc.getDocStatusAsFlag()
             Case "-"
             Case "R"
-                ckbApproved.Checked = True : ckbCompleted.Checked = True
+                ckbCompleted.Checked = True : ckbApproved.Checked = True
             Case "C"
                 ckbCompleted.Checked = True
         End Select
@@ -701,6 +701,7 @@ Public Class frmDocEditor
         dropTarget = draghelper_DragDrop("frmDocEditor/form", Me.myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg, sender, e, True, False, Me.hteTexter)
         If dropTarget = itemDropped.idpAttachment Then
             Me.initAttachments()
+            Me.txt_Title.Text = myDoc.Title
             statusbar_FillFromDoc(stbDoc, myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg)
             Me.tctrl_Edit.SelectedIndex = 1
         ElseIf dropTarget = itemDropped.idpURL Then
