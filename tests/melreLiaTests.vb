@@ -109,9 +109,12 @@ Namespace melreLiaTests
 
         <Fact>
         Public Sub ReadOnlyySetsBoxAndToolbar()
+            SelectAll("hello", FontStyle.Regular)
             ctl.ReadOnlyy = True
             Assert.True(Box().ReadOnly)
             Assert.False(Bar().Enabled)
+            Assert.False(Press(2))
+            Assert.Equal(FontStyle.Regular, Box().SelectionFont.Style)
         End Sub
 
         <Theory>

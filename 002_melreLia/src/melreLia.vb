@@ -82,9 +82,9 @@ Public Class melreLia
             Return rtbBox.Rtf
         End Get
         Set(ByVal Value As String)
-            ' Text that starts with "{" after optional spaces is loaded as RTF; anything else is
+            ' Text that starts with "{\rtf" after optional spaces is loaded as RTF; anything else is
             ' loaded as plain text.
-            If Regex.IsMatch(Value, "^ *\{") Then
+            If Regex.IsMatch(Value, "^ *\{\\rtf") Then
                 rtbBox.Rtf = Value
             Else
                 rtbBox.Text = Value
@@ -201,7 +201,9 @@ Public Class melreLia
 
     Private Sub rtbBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles rtbBox.KeyPress
         ' With Ctrl held, a letter key arrives as its place in the alphabet, e.g. Ctrl+B as 2.
-        ' Setting Handled keeps the control character out of the text.
+        ' Setting Handled keeps the control character out of the text. A read-only box changes no
+        ' formatting.
+        If rtbBox.ReadOnly Then Exit Sub
         Select Case e.KeyChar
             Case ChrW(2)
                 Call toggleBold()
