@@ -821,8 +821,7 @@ Public Class Doc
         Dim aKw() As Keyword
         Dim aU() As DocUser
 
-        Dim s As String = ""
-        s = _indent & "DocDump " & _title & ": Id:" & myDocID.ToString _
+        Dim s As String = _indent & "DocDump " & _title & ": Id:" & myDocID.ToString _
                         & "  St:" & CInt(myDocStatus).ToString & "/" & Me.getDocStatusAsFlag _
                                         & "/" & Me.getDocStatusAsText _
                                         & ": " & myTitle _

@@ -37,9 +37,9 @@ Public Class DocSearchResult
             ' Each keyword joins its own KeywordUsage alias, so a document must carry every given
             ' keyword. Two ids give KU0 and KU1.
             For n = 0 To _keywordIDs.Length - 1
-                from += ", KeywordUsage as KU" & (CType(n, String))
-                where &= IIf(where = "", "", " AND ") & "KU" & (CType(n, String)) & ".kwuKeywordSer=" & _keywordIDs(n) & _
-                    " AND KU" & (CType(n, String)) & ".kwuDocumentSer=docDocumentSer"
+                from += ", KeywordUsage as KU" & n
+                where &= IIf(where = "", "", " AND ") & "KU" & n & ".kwuKeywordSer=" & _keywordIDs(n) & _
+                    " AND KU" & n & ".kwuDocumentSer=docDocumentSer"
             Next
         End If
 
@@ -94,8 +94,7 @@ Public Class DocSearchResult
             col.ReadOnly = True
         Next
 
-        Dim result As DocSearchResult = New DocSearchResult("", dataTab)
-        Return result
+        Return New DocSearchResult("", dataTab)
 
     End Function
 End Class

@@ -63,11 +63,9 @@ Public Class DocUser
     End Function
 
     Public Function dump(ByVal _title As String, ByVal _indent As String) As String
-        Dim info As String = ""
-        info = _indent & "DocUserDump" & IIf(_title = "", "", " ") & _title & ": " & _
-            (CType(myUserID, String)) & "/" & _
+        Return _indent & "DocUserDump" & IIf(_title = "", "", " ") & _title & ": " & _
+            myUserID & "/" & _
             getRoleText(myRole) & "/" & _
             ToString()
-        Return info
     End Function
 End Class

@@ -33,7 +33,7 @@ Public Class KeywordTree
 
         ' The result is not needed, but this call throws kwErrIllegalKwStruct when some loaded
         ' keyword cannot be reached from the roots.
-        Dim subtree As SortedList = getKeywordSubtree(0, True, True)
+        getKeywordSubtree(0, True, True)
 
         ' build hierarchy texts
         fillHierarchy()
@@ -172,11 +172,11 @@ Public Class KeywordTree
             Next
         End While
 
-        Dim _id As Long
-        For Each _id In unusedIDs
+        Dim unusedID As Long
+        For Each unusedID In unusedIDs
             ' A keyword that is in use makes this throw and ends the loop. The renames and moves
             ' above stay applied.
-            removeKeywordSubtree(_id)
+            removeKeywordSubtree(unusedID)
         Next
 
         ' Renames and moves only refresh the changed keyword's own text, so descendants are
@@ -200,9 +200,8 @@ Public Class KeywordTree
 
     Public Sub changeKeywordSuperiorID(ByVal _id As Long, ByVal _newSuperior As Long)
         If _newSuperior <> 0 Then
-            Dim dummy As Keyword
             Try
-                dummy = getKeywordForID(_newSuperior)
+                getKeywordForID(_newSuperior)
             Catch ex As KnowException
                 Throw New KnowException(ex, "#know#kwErrSearchForSup", ex.Message)
             End Try
@@ -248,7 +247,7 @@ Public Class KeywordTree
         For Each kw In subtree.Values
             If kw.myID < tempIdMin Then
                 Dim usage As Long = CType(KnowEnv.libDbRow.scalarSelect("KeywordUsage", "kwuKeywordSer=" & kw.myID, "count(*)", "checkKwUsage"), Long)
-                If usage > 0 Then Return (CType(kw.myID, String)) & "/" & kw.myText
+                If usage > 0 Then Return kw.myID & "/" & kw.myText
             End If
         Next
 

@@ -187,7 +187,7 @@ Public Module KnowEnv
     Return myList
   End Function
 
-  Private Function checkConfig()
+  Private Sub checkConfig()
 
     ' --- Max internal categories
     myMaxCategoryNr = myCfg.getConfigValueInt("CategoryMaxInternal", "")
@@ -233,7 +233,7 @@ Public Module KnowEnv
       myTextCategories(0) = "Abstract"
     End If
 
-  End Function
+  End Sub
 
 #End Region
 
@@ -574,8 +574,7 @@ Public Module KnowEnv
   Public Sub reloadKeywordTree()
     ' The new tree is built completely before the shared reference is swapped. Callers that still
     ' hold the old tree keep using it.
-    Dim myNewKeywordTree As New KeywordTree
-    myKeywordTree = myNewKeywordTree
+    myKeywordTree = New KeywordTree
   End Sub
 
   ''' <summary>

@@ -112,12 +112,10 @@ Public Class User
 
         myRows = KnowEnv.libDbRow.rowSelect("Users", mywhere & " AND NOT " & attnameIsDisabled & "=true", "usrUserSer", "usrUserSer", "KnUserList", False, False)
         Dim myUserList(myRows.Rows.Count - 1) As User
-        Dim myUser As User
         For myRow = 0 To myRows.Rows.Count - 1
             ' Each user is rebuilt from its id, so its attributes are read separately from
             ' this query.
-            myUser = New User(CLng(myRows.Rows(myRow)("usrUserSer")))
-            myUserList(myRow) = myUser
+            myUserList(myRow) = New User(CLng(myRows.Rows(myRow)("usrUserSer")))
         Next
 
         Return myUserList
@@ -208,7 +206,7 @@ Public Class Text
         dbLongText = syvaFen.KnowEnv.libLTextMgr.loadLongText(_textID)
         ' Category is the first three characters of the reference info. Appending "999" keeps
         ' Substring from failing on short values, e.g. "120" gives "120999", so 120.
-        catTxt = CStr(dbLongText.ReferenceInfo & "999").Substring(0, 3)
+        catTxt = (dbLongText.ReferenceInfo & "999").Substring(0, 3)
         myCategory = CInt(catTxt)
         myLTextID = dbLongText.LTextID
         If dbLongText.containsText() Then ' internal text
@@ -228,7 +226,7 @@ Public Class Text
             Dim myFile As String
             ' Stored as "current|||original". The appended separator guarantees a second
             ' element, e.g. "x" gives "x|||", which splits into "x" and an empty original.
-            myFile = CStr(dbLongText.Contents & "|||")
+            myFile = dbLongText.Contents & "|||"
             myFiles = System.Text.RegularExpressions.Regex.Split(myFile, "\|\|\|")
             myFilename = myFiles(0).Trim
             myFilenameOrig = myFiles(1).Trim
@@ -357,11 +355,11 @@ Public Class Text
             ' store contents:
             If dbLongText Is Nothing Then
                 If myTextUsage = TextUsage.Internal Then
-                    Dim myDocTitle As Object = ""
+                    Dim myDocTitle As String = ""
                     ' Only category 0 carries the document title; other internal texts are
                     ' stored without one.
                     If myCategory = 0 Then myDocTitle = _docTitle
-                    dbLongText = KnowEnv.libLTextMgr.createLongText(CStr(myDocTitle), myContents, "rtf", _docID, cat3)
+                    dbLongText = KnowEnv.libLTextMgr.createLongText(myDocTitle, myContents, "rtf", _docID, cat3)
                 Else
                     ' Both names are kept so the original path survives after the file is
                     ' archived.
