@@ -5,7 +5,7 @@ Imports Xunit
 
 Namespace melreLiaTests
 
-    ' The RTF editor control (issue 3), driven through its own toolbar and rtbBox events under Xvfb.
+    ' The RTF editor control, driven through its own toolbar and rtbBox events under Xvfb.
     Public Class melreLiaTests
         Implements IDisposable
 

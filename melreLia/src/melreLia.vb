@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Public Class melreLia
 
 #Region "Membervariable"
-    Dim myIdentSize As Int32 = 10
+    Dim myIndentSize As Int32 = 10
 #End Region
 
 #Region "Membervariable, only in DE-Version needed"
@@ -30,7 +30,7 @@ Public Class melreLia
     End Sub
 
     Private Sub myInit()
-        rtbBox.BulletIndent = myIdentSize
+        rtbBox.BulletIndent = myIndentSize
     End Sub
 
     Private Sub melreLia_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -55,21 +55,19 @@ Public Class melreLia
         ' Keeps only the part before the first hyphen, e.g. "de-DE" becomes "de".
         myCurLanguage = Regex.Replace(myCurLanguage, "-.*$", "").ToLower
 
-        Dim ToolBarButton As ToolBarButton
-        For Each ToolBarButton In Me.ctlToolBar.Buttons
+        Dim myButton As ToolBarButton
+        For Each myButton In Me.ctlToolBar.Buttons
             Dim myButtonTag As String
             ' Every button needs a Tag, and it must be listed in myIconsInImagelist without the
             ' language suffix.
-            myButtonTag = CStr(ToolBarButton.Tag).ToLower
+            myButtonTag = CStr(myButton.Tag).ToLower
 
             ' check for right iconfile
             Dim myDesiredImageName As String
             ' e.g. Tag "btnBold" under "de-DE" looks up "btnbold_de", which is index 7.
             myDesiredImageName = myButtonTag & "_" & myCurLanguage
             If myImageListSearcher.ContainsKey(myDesiredImageName) Then
-                Dim myImageIndex As Integer
-                myImageIndex = CInt(myImageListSearcher(myDesiredImageName))
-                ToolBarButton.ImageIndex = myImageIndex
+                myButton.ImageIndex = CInt(myImageListSearcher(myDesiredImageName))
             End If
         Next
 
@@ -151,30 +149,24 @@ Public Class melreLia
     Private Sub toggleBold()
         ' SelectionFont is Nothing when the selection mixes fonts, and then nothing changes.
         If Not rtbBox.SelectionFont Is Nothing Then
-            Dim fontB As System.Drawing.Font
             Dim myCurrentStyle As System.Drawing.FontStyle = rtbBox.SelectionFont.Style
             ' Xor flips only the bold bit and keeps the other styles, e.g. Bold Or Italic becomes
             ' Italic.
-            fontB = New Font(rtbBox.SelectionFont, myCurrentStyle Xor FontStyle.Bold)
-            rtbBox.SelectionFont = fontB
+            rtbBox.SelectionFont = New Font(rtbBox.SelectionFont, myCurrentStyle Xor FontStyle.Bold)
         End If
     End Sub
 
     Private Sub toggleItalic()
         If Not rtbBox.SelectionFont Is Nothing Then
-            Dim fontI As System.Drawing.Font
             Dim myCurrentStyle As System.Drawing.FontStyle = rtbBox.SelectionFont.Style
-            fontI = New Font(rtbBox.SelectionFont, myCurrentStyle Xor FontStyle.Italic)
-            rtbBox.SelectionFont = fontI
+            rtbBox.SelectionFont = New Font(rtbBox.SelectionFont, myCurrentStyle Xor FontStyle.Italic)
         End If
     End Sub
 
     Private Sub toggleUnderline()
         If Not rtbBox.SelectionFont Is Nothing Then
-            Dim fontU As System.Drawing.Font
             Dim myCurrentStyle As System.Drawing.FontStyle = rtbBox.SelectionFont.Style
-            fontU = New Font(rtbBox.SelectionFont, myCurrentStyle Xor FontStyle.Underline)
-            rtbBox.SelectionFont = fontU
+            rtbBox.SelectionFont = New Font(rtbBox.SelectionFont, myCurrentStyle Xor FontStyle.Underline)
         End If
     End Sub
 
@@ -187,11 +179,11 @@ Public Class melreLia
     End Sub
 
     Private Sub textIndent()
-        rtbBox.SelectionIndent += myIdentSize
+        rtbBox.SelectionIndent += myIndentSize
     End Sub
 
     Private Sub textUndent()
-        Dim myNextIndent As Integer = rtbBox.SelectionIndent - myIdentSize
+        Dim myNextIndent As Integer = rtbBox.SelectionIndent - myIndentSize
         ' Clamps at zero, e.g. an indent of 5 becomes 0 rather than -5.
         If myNextIndent < 0 Then myNextIndent = 0
         rtbBox.SelectionIndent = myNextIndent
