@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports Xunit
 Imports ixreTor
 
-' The program (issue 4), started as Main starts it on a fresh data folder and driven through its
+' The program, started as Main starts it on a fresh data folder and driven through its
 ' forms under Xvfb. Modal dialogs are answered by replies given to withDialogs.
 Public Class ixreTorTests
     Implements IDisposable
@@ -189,18 +189,18 @@ Public Class ixreTorTests
         start()
         Dim ed As frmDocEditor = editor(0)
         Assert.Equal("New document", ed.txt_Title.Text)
-        ed.hteTexter.Text = "summary"
+        ed.rteTexter.Text = "summary"
         ed.lst_Text.SelectedIndex = 1
-        ed.hteTexter.Text = "more"
+        ed.rteTexter.Text = "more"
         ed.lst_Text.SelectedIndex = 0
-        Assert.Equal("summary", ed.hteTexter.Text.Trim)
+        Assert.Equal("summary", ed.rteTexter.Text.Trim)
         ed.lst_Text.SelectedIndex = 1
         ed.btn_Ok.PerformClick()
         Assert.Equal({"000", "001"}, rows("SELECT ltxReferenceInfo FROM LText ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
         ed = editor(firstDocID())
         ed.lst_Text.SelectedIndex = 1
-        Assert.Equal("more", ed.hteTexter.Text.Trim)
-        ed.hteTexter.Text = " "
+        Assert.Equal("more", ed.rteTexter.Text.Trim)
+        ed.rteTexter.Text = " "
         ed.lst_Text.SelectedIndex = 0
         ed.btn_Ok.PerformClick()
         Assert.Equal(1L, count("LText WHERE ltxSearch LIKE '%summary%'"))
@@ -313,7 +313,7 @@ Public Class ixreTorTests
     Public Sub EditorTakesDroppedFileAndURL()
         start()
         Dim ed As frmDocEditor = editor(0)
-        ed.hteTexter.Text = "see"
+        ed.rteTexter.Text = "see"
         Dim myFile As String = Path.Combine(Dir, "plan.txt")
         File.WriteAllText(myFile, "p")
         raise(ed, "DragDrop", drop(DataFormats.FileDrop, {myFile}))
@@ -321,7 +321,7 @@ Public Class ixreTorTests
         Assert.Equal("plan", ed.lst_Attachments.Items(0).ToString)
         raise(ed, "DragDrop", drop("UniformResourceLocator", New MemoryStream(Text.Encoding.ASCII.GetBytes("http://example.org/b"))))
         Assert.Equal(0, ed.tctrl_Edit.SelectedIndex)
-        Assert.Contains("http://example.org/b", ed.hteTexter.Text)
+        Assert.Contains("http://example.org/b", ed.rteTexter.Text)
     End Sub
 
     <Fact>

@@ -36,7 +36,7 @@ Partial Public Class frmAbout
     Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
     Friend WithEvents lblVersionPrompt As System.Windows.Forms.Label
     Friend WithEvents lblVersion As System.Windows.Forms.Label
-    Friend WithEvents lblBuildBuildPrompt As System.Windows.Forms.Label
+    Friend WithEvents lblBuildPrompt As System.Windows.Forms.Label
     Friend WithEvents lblBuild As System.Windows.Forms.Label
     Friend WithEvents lblBeta As System.Windows.Forms.Label
     Friend WithEvents lblCopyright As System.Windows.Forms.Label
@@ -50,7 +50,7 @@ Partial Public Class frmAbout
         Me.btn_Ok = New System.Windows.Forms.Button()
         Me.LinkLabel2 = New System.Windows.Forms.LinkLabel()
         Me.HelpProvider1 = New System.Windows.Forms.HelpProvider()
-        Me.lblBuildBuildPrompt = New System.Windows.Forms.Label()
+        Me.lblBuildPrompt = New System.Windows.Forms.Label()
         Me.lblBuild = New System.Windows.Forms.Label()
         Me.lblBeta = New System.Windows.Forms.Label()
         Me.SuspendLayout()
@@ -117,14 +117,14 @@ Partial Public Class frmAbout
         Me.LinkLabel2.Text = "Buy powerDOCUMENTS"
         Me.LinkLabel2.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'lblBuildBuildPrompt
+        'lblBuildPrompt
         '
-        Me.lblBuildBuildPrompt.Location = New System.Drawing.Point(24, 32)
-        Me.lblBuildBuildPrompt.Name = "lblBuildBuildPrompt"
-        Me.lblBuildBuildPrompt.Size = New System.Drawing.Size(40, 16)
-        Me.lblBuildBuildPrompt.TabIndex = 7
-        Me.lblBuildBuildPrompt.Text = "Build:"
-        Me.lblBuildBuildPrompt.Visible = False
+        Me.lblBuildPrompt.Location = New System.Drawing.Point(24, 32)
+        Me.lblBuildPrompt.Name = "lblBuildPrompt"
+        Me.lblBuildPrompt.Size = New System.Drawing.Size(40, 16)
+        Me.lblBuildPrompt.TabIndex = 7
+        Me.lblBuildPrompt.Text = "Build:"
+        Me.lblBuildPrompt.Visible = False
         '
         'lblBuild
         '
@@ -150,7 +150,7 @@ Partial Public Class frmAbout
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.lblBeta)
         Me.Controls.Add(Me.lblBuild)
-        Me.Controls.Add(Me.lblBuildBuildPrompt)
+        Me.Controls.Add(Me.lblBuildPrompt)
         Me.Controls.Add(Me.LinkLabel2)
         Me.Controls.Add(Me.btn_Ok)
         Me.Controls.Add(Me.lblCopyright)

@@ -10,7 +10,7 @@ Partial Public Class frmAbout
     Inherits System.Windows.Forms.Form
 
     Private Sub frmAbout_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        FormInit(Me, Helpprovider1, False)
+        FormInit(Me, HelpProvider1, False)
 
         PictureBox1.Image = __klvLibEnv.appIcon.ToBitmap
         lblVersion.Text = syvaFen.KnowEnv.appVersion(False)

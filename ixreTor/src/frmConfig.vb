@@ -77,7 +77,7 @@ Public Class frmConfig
 		ToolTip1.SetToolTip(btnAdvanced, myLibEnv.engineRes.resGetString("#tooltipCfg_btnAdvanced", Nothing, Nothing, Nothing, Nothing, Nothing, False, True, False))
 		ToolTip1.SetToolTip(btnCancel, myLibEnv.engineRes.resGetString("#tooltipCfg_btnCancel", Nothing, Nothing, Nothing, Nothing, Nothing, False, True, False))
 	End Sub
-	Private Sub set1Tooltip(ByVal _cntl1 As System.Windows.Forms.Control, ByVal _cntl2 As System.Windows.Forms.Control, ByVal _key As String, Optional ByVal _par As String = "")
+	Private Sub set1Tooltip(ByVal _control As System.Windows.Forms.Control, ByVal _label As System.Windows.Forms.Control, ByVal _key As String, Optional ByVal _par As String = "")
 		' _par carries the field number, so the ten field titles can get different texts from the
 		' one "CategoryTitle" key.
 		Dim myTooltip As String = myLibEnv.engineRes.resGetString("#tooltipCfg_" & _key, _par, Nothing, Nothing, Nothing, Nothing, False, True, False)
@@ -85,9 +85,9 @@ Public Class frmConfig
 		If myTooltip Is Nothing OrElse myTooltip = "" Then
 			myTooltip = myHelper.getKeyDescription(_key)
 		End If
-		ToolTip1.SetToolTip(_cntl1, myTooltip)
+		ToolTip1.SetToolTip(_control, myTooltip)
 		' The label gets the same tooltip, so hovering the caption also shows the hint.
-		If Not _cntl2 Is Nothing Then ToolTip1.SetToolTip(_cntl2, myTooltip)
+		If Not _label Is Nothing Then ToolTip1.SetToolTip(_label, myTooltip)
 	End Sub
 
 	Private Sub setContents()
@@ -113,10 +113,10 @@ Public Class frmConfig
 	End Sub
 
 	Private Sub btnAdvanced_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdvanced.Click
-		Dim myCfgDlg2 As New klvLib.ConfigDlgForm(myHelper, False, False, False)
-		myCfgDlg2.ShowDialog(Me)
+		Dim myCfgDlg As New klvLib.ConfigDlgForm(myHelper, False, False, False)
+		myCfgDlg.ShowDialog(Me)
 		Me.Activate()
-		myCfgDlg2.Dispose()
+		myCfgDlg.Dispose()
 		' The Advanced dialog edits the same helper, so the controls are reloaded to show its
 		' changes.
 		Call Me.setContents()

@@ -20,7 +20,7 @@ Partial Class frmDocEditor
         Me.tctrl_Edit = New System.Windows.Forms.TabControl
         Me.tpg_Enter = New System.Windows.Forms.TabPage
         Me.lst_Text = New System.Windows.Forms.ListBox
-        Me.hteTexter = New melreLia.melreLia
+        Me.rteTexter = New melreLia.melreLia
         Me.tpg_Attachments = New System.Windows.Forms.TabPage
         Me.lbl_AttPathOrig = New System.Windows.Forms.Label
         Me.txt_AttPathOrig = New System.Windows.Forms.TextBox
@@ -103,7 +103,7 @@ Partial Class frmDocEditor
         'tpg_Enter
         '
         Me.tpg_Enter.Controls.Add(Me.lst_Text)
-        Me.tpg_Enter.Controls.Add(Me.hteTexter)
+        Me.tpg_Enter.Controls.Add(Me.rteTexter)
         Me.tpg_Enter.ImageIndex = 0
         Me.tpg_Enter.Location = New System.Drawing.Point(4, 39)
         Me.tpg_Enter.Name = "tpg_Enter"
@@ -121,15 +121,15 @@ Partial Class frmDocEditor
         Me.lst_Text.Size = New System.Drawing.Size(128, 251)
         Me.lst_Text.TabIndex = 1
         '
-        'hteTexter
+        'rteTexter
         '
-        Me.hteTexter.Anchor = (((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.rteTexter.Anchor = (((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right)
-        Me.hteTexter.Location = New System.Drawing.Point(144, 8)
-        Me.hteTexter.Name = "hteTexter"
-        Me.hteTexter.Size = New System.Drawing.Size(432, 256)
-        Me.hteTexter.TabIndex = 2
+        Me.rteTexter.Location = New System.Drawing.Point(144, 8)
+        Me.rteTexter.Name = "rteTexter"
+        Me.rteTexter.Size = New System.Drawing.Size(432, 256)
+        Me.rteTexter.TabIndex = 2
         '
         'tpg_Attachments
         '
@@ -657,7 +657,7 @@ Partial Class frmDocEditor
     Friend WithEvents mnuCxActTexts As System.Windows.Forms.MenuItem
     Friend WithEvents mnuCxActKw As System.Windows.Forms.MenuItem
     Friend WithEvents mnuCxActExperts As System.Windows.Forms.MenuItem
-    Friend WithEvents hteTexter As melreLia.melreLia
+    Friend WithEvents rteTexter As melreLia.melreLia
     Friend WithEvents ContextMenuMaint As System.Windows.Forms.ContextMenu
     Friend WithEvents mnuDumpDoc As System.Windows.Forms.MenuItem
     Friend WithEvents stbP1 As System.Windows.Forms.StatusBarPanel

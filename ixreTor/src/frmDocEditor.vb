@@ -110,16 +110,16 @@ Public Class frmDocEditor
     End Sub
 
     Private Sub frmDocEditor_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        Main.__libLogger.logMsg(klvLib.Logger.logSeverity.logDebugInfo, klvLib.Logger.logClass.logGui, "ScrBarTest 'ResizeToDo+++' Dlg:" & Me.Width & "/" & Me.Height & "  Tab:" & Me.tctrl_Edit.Left & "/" & Me.tctrl_Edit.Top & "/" & Me.tctrl_Edit.Width & "/" & Me.tctrl_Edit.Height & "  Edit:" & Me.hteTexter.Left & "/" & Me.hteTexter.Top & "/" & Me.hteTexter.Width & "/" & Me.hteTexter.Height)
+        Main.__libLogger.logMsg(klvLib.Logger.logSeverity.logDebugInfo, klvLib.Logger.logClass.logGui, "ScrBarTest 'ResizeToDo+++' Dlg:" & Me.Width & "/" & Me.Height & "  Tab:" & Me.tctrl_Edit.Left & "/" & Me.tctrl_Edit.Top & "/" & Me.tctrl_Edit.Width & "/" & Me.tctrl_Edit.Height & "  Edit:" & Me.rteTexter.Left & "/" & Me.rteTexter.Top & "/" & Me.rteTexter.Width & "/" & Me.rteTexter.Height)
 
         ' Fills the tab page below the tab headers. For example, a 320 px tab control with 35 px
         ' headers and a top of 8 gives 277.
         Me.lst_Text.Height = Me.tctrl_Edit.Height - Me.tctrl_Edit.ItemSize.Height - Me.lst_Text.Top
-        Me.hteTexter.Height = Me.lst_Text.Height
+        Me.rteTexter.Height = Me.lst_Text.Height
         ' Leaves a right margin of 1.5 times lst_Text's left offset. For example, 592 - 144 - 8 *
         ' 1.5 = 436.
-        Me.hteTexter.Width = Me.tctrl_Edit.Width - Me.hteTexter.Left - (Me.lst_Text.Left * 1.5)
-        Main.__libLogger.logMsg(klvLib.Logger.logSeverity.logDebugInfo, klvLib.Logger.logClass.logGui, "ScrBarTest 'ResizeDone+++' Dlg:" & Me.Width & "/" & Me.Height & "  Tab:" & Me.tctrl_Edit.Left & "/" & Me.tctrl_Edit.Top & "/" & Me.tctrl_Edit.Width & "/" & Me.tctrl_Edit.Height & "  Edit:" & Me.hteTexter.Left & "/" & Me.hteTexter.Top & "/" & Me.hteTexter.Width & "/" & Me.hteTexter.Height)
+        Me.rteTexter.Width = Me.tctrl_Edit.Width - Me.rteTexter.Left - (Me.lst_Text.Left * 1.5)
+        Main.__libLogger.logMsg(klvLib.Logger.logSeverity.logDebugInfo, klvLib.Logger.logClass.logGui, "ScrBarTest 'ResizeDone+++' Dlg:" & Me.Width & "/" & Me.Height & "  Tab:" & Me.tctrl_Edit.Left & "/" & Me.tctrl_Edit.Top & "/" & Me.tctrl_Edit.Width & "/" & Me.tctrl_Edit.Height & "  Edit:" & Me.rteTexter.Left & "/" & Me.rteTexter.Top & "/" & Me.rteTexter.Width & "/" & Me.rteTexter.Height)
     End Sub
 
     Private Sub lbox_KeywordsDoc_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) _
@@ -157,7 +157,7 @@ Public Class frmDocEditor
     ''' category selected now. Only debriefers' edits are written back to the document.
     ''' </summary>
     Private Sub changeText()
-        Dim actText As String = Me.hteTexter.Rtf
+        Dim actText As String = Me.rteTexter.Rtf
         If actText Is Nothing Then actText = ""
 
         ' lst_Text_lastIndex starts at -1, so the first call, raised when loadCategories selects
@@ -168,12 +168,12 @@ Public Class frmDocEditor
             ' Category 0 gets a text object even when its content is blank. Other categories only
             ' get one once they contain non-blank text.
             If (myDoc.getInternalText(lastSelItem.ID) Is Nothing) And _
-               ((Me.hteTexter.Text.Trim <> "") Or (lastSelItem.ID = 0)) Then
+               ((Me.rteTexter.Text.Trim <> "") Or (lastSelItem.ID = 0)) Then
                 myDoc.setInternalText(New syvaFen.Text(syvaFen.TextType.RTF, actText, lastSelItem.ID))
             ElseIf Not (myDoc.getInternalText(lastSelItem.ID) Is Nothing) Then
                 ' Blanking a category other than 0 removes its text from the document instead of
                 ' storing an empty one.
-                If (Me.hteTexter.Text.Trim = "") _
+                If (Me.rteTexter.Text.Trim = "") _
                       And (lastSelItem.ID <> 0) Then
                     myDoc.removeInternalText(myDoc.getInternalText(lastSelItem.ID))
                 ElseIf myDoc.getInternalText(lastSelItem.ID).Contents <> actText.Trim Then
@@ -188,9 +188,9 @@ Public Class frmDocEditor
         Dim selItem As klvLib.ListBoxItemNum = CType(Me.lst_Text.SelectedItem, klvLib.ListBoxItemNum)
         If Not selItem Is Nothing Then
             If myDoc.getInternalText(selItem.ID) Is Nothing Then
-                Me.hteTexter.Rtf = ""
+                Me.rteTexter.Rtf = ""
             Else
-                Me.hteTexter.Rtf = myDoc.getInternalText(selItem.ID).Contents
+                Me.rteTexter.Rtf = myDoc.getInternalText(selItem.ID).Contents
             End If
         End If
 
@@ -405,9 +405,9 @@ Public Class frmDocEditor
                     queryAddAttachment = Main.__libRes.resGetString("#errAttTitleAlreadyEx")
                 End If
                 If usedPath Then
-                    queryAddAttachment &= IIf(queryAddAttachment = "", "", Chr(13) & Chr(10)) & Main.__libRes.resGetString("#errAttPathAlreadyEx")
+                    queryAddAttachment &= IIf(queryAddAttachment = "", "", vbCrLf) & Main.__libRes.resGetString("#errAttPathAlreadyEx")
                 End If
-                resp = MsgBox(queryAddAttachment & Chr(13) & Chr(10) & Main.__libRes.resGetString("#askAddAttAnyway") & " ?", MsgBoxStyle.YesNoCancel, syvaFen.KnowEnv.appName)
+                resp = MsgBox(queryAddAttachment & vbCrLf & Main.__libRes.resGetString("#askAddAttAnyway") & " ?", MsgBoxStyle.YesNoCancel, syvaFen.KnowEnv.appName)
                 If resp = MsgBoxResult.Cancel Or resp = MsgBoxResult.No Then
                     Exit Sub
                 End If
@@ -612,7 +612,7 @@ Public Class frmDocEditor
 
         If Me.ckbCompleted.Checked Or Not debrieferMode Then
             Me.txt_Title.Enabled = False
-            Me.hteTexter.ReadOnlyy = True
+            Me.rteTexter.ReadOnlyy = True
             Me.btn_KeywordRemove.Enabled = False
             Me.btn_KeywordAdd.Enabled = False
             Me.tvw_Keywords.Enabled = False
@@ -629,7 +629,7 @@ Public Class frmDocEditor
             Me.txt_AttTitle.Enabled = False
         Else
             Me.txt_Title.Enabled = True
-            Me.hteTexter.ReadOnlyy = False
+            Me.rteTexter.ReadOnlyy = False
             Me.btn_KeywordRemove.Enabled = True
             Me.btn_KeywordAdd.Enabled = True
             Me.tvw_Keywords.Enabled = True
@@ -698,7 +698,7 @@ Public Class frmDocEditor
     Private Sub frmDocEditor_DragDrop(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragDrop
         Dim dropTarget As itemDropped
-        dropTarget = draghelper_DragDrop("frmDocEditor/form", Me.myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg, sender, e, True, False, Me.hteTexter)
+        dropTarget = draghelper_DragDrop("frmDocEditor/form", Me.myDoc, syvaFen.KnowEnv.libRes, syvaFen.KnowEnv.libCfg, sender, e, True, False, Me.rteTexter)
         If dropTarget = itemDropped.idpAttachment Then
             Me.initAttachments()
             Me.txt_Title.Text = myDoc.Title
@@ -753,14 +753,13 @@ Public Class frmDocEditor
                                                ByVal _sender As Object, ByVal _e As System.Windows.Forms.DragEventArgs, _
                                                Optional ByVal _allowURL As Boolean = False, _
                                                Optional ByVal _allowText As Boolean = False, _
-                                               Optional ByVal _HtmlEditor As melreLia.melreLia = Nothing) _
+                                               Optional ByVal _rtfEditor As melreLia.melreLia = Nothing) _
                As itemDropped
         ' Stays at the enum's zero value when nothing was handled or an error was shown.
         Dim result As itemDropped = Nothing
         Dim catURL As Integer, catText As Integer
         catURL = draghelper_getDropCat(_allowURL, "CatToDropURLs", _cfg)
         catText = draghelper_getDropCat(_allowText, "CatToDropRTFs", _cfg)
-        Dim doc As syvaFen.Doc = _doc
 
         Try
             If _e.Data.GetDataPresent(DataFormats.FileDrop) Then
@@ -770,9 +769,9 @@ Public Class frmDocEditor
                 For actFile = 0 To files.Length - 1
                     ' Each dropped file becomes an attachment in the next free category that myDoc
                     ' reports. The first file's title replaces the document title.
-                    newAtt = New syvaFen.Text("", CType(files(actFile), String), doc.getNextFreeAttachmentCategoryNr, False)
-                    If actFile = 0 Then doc.Title = newAtt.Title
-                    doc.addAttachment(newAtt)
+                    newAtt = New syvaFen.Text("", CType(files(actFile), String), _doc.getNextFreeAttachmentCategoryNr, False)
+                    If actFile = 0 Then _doc.Title = newAtt.Title
+                    _doc.addAttachment(newAtt)
                 Next
                 result = itemDropped.idpAttachment
             ElseIf _e.Data.GetDataPresent("UniformResourceLocator") _
@@ -780,33 +779,29 @@ Public Class frmDocEditor
                 Dim uriStream As System.IO.MemoryStream = CType(_e.Data.GetData("UniformResourceLocator"), System.IO.MemoryStream)
                 Dim reader As New System.IO.StreamReader(uriStream)
                 ' NUL characters are removed from the link data before it is used as text.
-                Dim uriText As String = reader.ReadToEnd.Replace(Chr(0), "")
-                Dim html As String
-
-                html = uriText
+                Dim uriText As String = reader.ReadToEnd.Replace(vbNullChar, "")
 
                 ' With an editor, the link is inserted into the open text. Without one, the link
                 ' becomes the whole text of the configured URL category.
-                If _HtmlEditor Is Nothing Then
-                    Dim newText As New syvaFen.Text(syvaFen.TextType.RTF, html, catURL)
-                    doc.setInternalText(newText)
+                If _rtfEditor Is Nothing Then
+                    Dim newText As New syvaFen.Text(syvaFen.TextType.RTF, uriText, catURL)
+                    _doc.setInternalText(newText)
                 Else
-                    CType(_HtmlEditor.Controls("rtbBox"), RichTextBox).SelectedText = vbCrLf & html
+                    CType(_rtfEditor.Controls("rtbBox"), RichTextBox).SelectedText = vbCrLf & uriText
                 End If
                 result = itemDropped.idpURL
             ElseIf (_e.Data.GetDataPresent("HTML Format") Or _e.Data.GetDataPresent("Text")) And (0 <= catText) Then
                 Dim dropText As String = ""
                 If _e.Data.GetDataPresent("HTML Format") Then
-                    Dim dataObj As Object = CType(_e.Data.GetData("HTML Format"), Object)
                     ' Re-decodes the HTML Format string as UTF-8 before the tags are stripped.
-                    Dim bites() As Byte = System.Text.Encoding.Default.GetBytes(CType(dataObj, String))
-                    Dim dataStr As String = System.Text.ASCIIEncoding.UTF8.GetString(bites)
+                    Dim htmlBytes() As Byte = Encoding.Default.GetBytes(CType(_e.Data.GetData("HTML Format"), String))
+                    Dim dataStr As String = Encoding.UTF8.GetString(htmlBytes)
                     dropText = klvLib.FormsHelperHTML.stripHtml(dataStr, "*")
                 Else
                     dropText = CType(_e.Data.GetData("Text"), String)
                 End If
                 Dim newText As New syvaFen.Text(syvaFen.TextType.RTF, dropText, catText)
-                doc.setInternalText(newText)
+                _doc.setInternalText(newText)
                 ' The drop handler of this form does not refresh the editor for text drops.
                 result = itemDropped.idpText
             End If
@@ -825,24 +820,24 @@ Public Class frmDocEditor
     ''' </summary>
     Friend Shared Sub statusbar_FillFromDoc(ByVal _statusbar As System.Windows.Forms.StatusBar, ByVal _doc As syvaFen.Doc, _
                  ByVal _resMgr As klvLib.ResourceMgr, ByVal _cfg As klvLib.Config)
-        Dim _cntKeywords As Integer = _doc.getKeywordList().Length
-        Dim _cntAttachments As Integer = _doc.getAttachmentList().Length
-        Dim _cntInternalTexts As Integer = 0
-        For Each _Text As syvaFen.Text In _doc.getInternalTextList
+        Dim cntKeywords As Integer = _doc.getKeywordList().Length
+        Dim cntAttachments As Integer = _doc.getAttachmentList().Length
+        Dim cntInternalTexts As Integer = 0
+        For Each actText As syvaFen.Text In _doc.getInternalTextList
             ' The internal text list may hold Nothing entries for empty category slots, so only
             ' real texts are counted.
-            If Not (_Text Is Nothing) Then _cntInternalTexts += 1
+            If Not (actText Is Nothing) Then cntInternalTexts += 1
         Next
 
-        _statusbar.Panels.Item(0).Text = _resMgr.resGetString("#statbarDocCntIntText", CStr(_cntInternalTexts))
-        _statusbar.Panels.Item(1).Text = _resMgr.resGetString("#statbarDocCntAtt", CStr(_cntAttachments))
-        _statusbar.Panels.Item(2).Text = _resMgr.resGetString("#statbarDocCntKw", CStr(_cntKeywords))
+        _statusbar.Panels.Item(0).Text = _resMgr.resGetString("#statbarDocCntIntText", CStr(cntInternalTexts))
+        _statusbar.Panels.Item(1).Text = _resMgr.resGetString("#statbarDocCntAtt", CStr(cntAttachments))
+        _statusbar.Panels.Item(2).Text = _resMgr.resGetString("#statbarDocCntKw", CStr(cntKeywords))
     End Sub
 
 #Region "CancelOnDialogResult handling"
 
     Private Sub btn_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Cancel.Click
-        Main.__libLogger.logMsg(klvLib.Logger.logSeverity.logDebugInfo, klvLib.Logger.logClass.logGui, "ScrBarTest 'Cancel+++' Dlg:" & Me.Width & "/" & Me.Height & "  Tab:" & Me.tctrl_Edit.Left & "/" & Me.tctrl_Edit.Top & "/" & Me.tctrl_Edit.Width & "/" & Me.tctrl_Edit.Height & "  Edit:" & Me.hteTexter.Left & "/" & Me.hteTexter.Top & "/" & Me.hteTexter.Width & "/" & Me.hteTexter.Height)
+        Main.__libLogger.logMsg(klvLib.Logger.logSeverity.logDebugInfo, klvLib.Logger.logClass.logGui, "ScrBarTest 'Cancel+++' Dlg:" & Me.Width & "/" & Me.Height & "  Tab:" & Me.tctrl_Edit.Left & "/" & Me.tctrl_Edit.Top & "/" & Me.tctrl_Edit.Width & "/" & Me.tctrl_Edit.Height & "  Edit:" & Me.rteTexter.Left & "/" & Me.rteTexter.Top & "/" & Me.rteTexter.Width & "/" & Me.rteTexter.Height)
         ' Nothing is stored, so all changes made to myDoc in this dialog stay unsaved.
         Me.Dispose()
     End Sub
@@ -900,7 +895,7 @@ Public Class frmDocEditor
     Private Sub mnuCxActTexts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCxActTexts.Click
         ' The indexes follow the tab page order: 0 texts, 1 attachments, 2 keywords, 3 experts.
         Me.tctrl_Edit.SelectedIndex = 0
-        Me.hteTexter.Focus()
+        Me.rteTexter.Focus()
     End Sub
 
     Private Sub mnuCxActAtt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCxActAtt.Click
