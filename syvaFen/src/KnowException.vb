@@ -29,7 +29,7 @@ Public Class KnowException
 End Class
 
 ''' <summary>
-''' business exception with special resource message: keyword contains currently invalid characters      
+''' business exception with special resource message: keyword is in use
 ''' </summary>
 ''' <remarks>parameters see calratorLib.AppException</remarks>
 Public Class KnowExceptionKwInUse
